@@ -1,0 +1,3 @@
+Imports System.Data.Linq.Mapping
+Partial Public Class DataClasses1DataContext
+End Class
