@@ -30,7 +30,7 @@ Public Class Change_Password
                     objUserDetail.Rmc = CInt(drUser("RECORD_MODIFIED_COUNT")) + 1
                     objUserDetail.ModifiedBy = CStr(Session("User_Name"))
                     objUserDetail.LocationId = CInt(Session("LocationId"))
-                    objUserDetail.MachineName = CStr(Session("MACHINE NAME"))
+                    objUserDetail.MachineName = CStr(Session("MACHINE_NAME"))
                     intLastUpdateFlag = objuser1.Update(objUserDetail)
                     If intLastUpdateFlag > 0 Then
                         ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Saved Successfully','Change_Password.aspx');", True)

@@ -99,7 +99,7 @@ Public Class Invoice
                     rdoCNote.Enabled = False
 
 
-                ElseIf dt.Rows(0).Item("INVOICE_TYPE") = ModComm.LookupMst.SYTANIX_Proforma Then
+                ElseIf dt.Rows(0).Item("INVOICE_TYPE") = ModComm.LookupMst.CybeVex Then
                     rdoInvoice.Checked = False
                     rdoCNote.Checked = False
                     rdoProforma.Checked = True
@@ -114,7 +114,7 @@ Public Class Invoice
                     rdoCNote.Enabled = False
 
 
-                ElseIf dt.Rows(0).Item("INVOICE_TYPE") = ModComm.LookupMst.SYTANIX_CreditNote Then
+                ElseIf dt.Rows(0).Item("INVOICE_TYPE") = ModComm.LookupMst.SoltaVik Then
 
                     rdoProforma.Enabled = False
                     rdoInvoice.Enabled = False
@@ -1039,38 +1039,38 @@ Public Class Invoice
             dt = objInvoice.get_Course_Inv(CInt(hfCustId.Value), CInt(ddl_Sch.SelectedValue), CInt(ddl_course.SelectedValue))
             If Not dt Is Nothing Then
                 If dt.Rows.Count > 0 Then
-                    If Not IsDBNull(dt(0).Item("CURRENCY_S")) Then
-                        ddlCurrency.SelectedValue = dt(0).Item("CURRENCY_S").ToString()
+                    If Not IsDBNull(dt.Rows(0).Item("CURRENCY_S")) Then
+                        ddlCurrency.SelectedValue = dt.Rows(0).Item("CURRENCY_S").ToString()
                     End If
 
-                    If Not IsDBNull(dt(0).Item("COURSE_NAME")) Then
-                        CType(gvInvoice.Rows(0).FindControl("txtDesc"), TextBox).Text = "Course Name - " & dt(0).Item("COURSE_NAME").ToString()
+                    If Not IsDBNull(dt.Rows(0).Item("COURSE_NAME")) Then
+                        CType(gvInvoice.Rows(0).FindControl("txtDesc"), TextBox).Text = "Course Name - " & dt.Rows(0).Item("COURSE_NAME").ToString()
                     End If
 
-                    If Not IsDBNull(dt(0).Item("Diploma")) Then
+                    If Not IsDBNull(dt.Rows(0).Item("Diploma")) Then
                         If gvInvoice.Rows.Count < 2 Then
                             btnAddRow_Click(Nothing, Nothing)
                         End If
-                        CType(gvInvoice.Rows(1).FindControl("txtDesc"), TextBox).Text = "Diploma/Certificate - " & dt(0).Item("Diploma").ToString()
+                        CType(gvInvoice.Rows(1).FindControl("txtDesc"), TextBox).Text = "Diploma/Certificate - " & dt.Rows(0).Item("Diploma").ToString()
                     End If
 
-                    If Not IsDBNull(dt(0).Item("START_DATE")) Then
+                    If Not IsDBNull(dt.Rows(0).Item("START_DATE")) Then
                         If gvInvoice.Rows.Count < 3 Then
                             btnAddRow_Click(Nothing, Nothing)
                         End If
-                        CType(gvInvoice.Rows(2).FindControl("txtDesc"), TextBox).Text = "Course Date " & dt(0).Item("START_DATE").ToString()
+                        CType(gvInvoice.Rows(2).FindControl("txtDesc"), TextBox).Text = "Course Date " & dt.Rows(0).Item("START_DATE").ToString()
                     End If
 
-                    If Not IsDBNull(dt(0).Item("DISCOUNT")) Then
+                    If Not IsDBNull(dt.Rows(0).Item("DISCOUNT")) Then
                         If gvInvoice.Rows.Count < 3 Then
                             btnAddRow_Click(Nothing, Nothing)
-                            CType(gvInvoice.Rows(2).FindControl("txtDesc"), TextBox).Text = dt(0).Item("DISCOUNT").ToString()
-                            CType(gvInvoice.Rows(2).FindControl("txtAmt"), TextBox).Text = dt(0).Item("DISCOUNT_VALUE").ToString()
+                            CType(gvInvoice.Rows(2).FindControl("txtDesc"), TextBox).Text = dt.Rows(0).Item("DISCOUNT").ToString()
+                            CType(gvInvoice.Rows(2).FindControl("txtAmt"), TextBox).Text = dt.Rows(0).Item("DISCOUNT_VALUE").ToString()
                         Else
                             If gvInvoice.Rows.Count < 4 Then
                                 btnAddRow_Click(Nothing, Nothing)
-                                CType(gvInvoice.Rows(3).FindControl("txtDesc"), TextBox).Text = dt(0).Item("DISCOUNT").ToString()
-                                CType(gvInvoice.Rows(3).FindControl("txtAmt"), TextBox).Text = dt(0).Item("DISCOUNT_VALUE").ToString()
+                                CType(gvInvoice.Rows(3).FindControl("txtDesc"), TextBox).Text = dt.Rows(0).Item("DISCOUNT").ToString()
+                                CType(gvInvoice.Rows(3).FindControl("txtAmt"), TextBox).Text = dt.Rows(0).Item("DISCOUNT_VALUE").ToString()
                             End If
                         End If
                     Else
@@ -1086,11 +1086,11 @@ Public Class Invoice
                             End If
                         End If
                     End If
-                    If Not IsDBNull(dt(0).Item("AMOUNT")) Then
-                        CType(gvInvoice.Rows(0).FindControl("txtAmt"), TextBox).Text = dt(0).Item("AMOUNT").ToString()
+                    If Not IsDBNull(dt.Rows(0).Item("AMOUNT")) Then
+                        CType(gvInvoice.Rows(0).FindControl("txtAmt"), TextBox).Text = dt.Rows(0).Item("AMOUNT").ToString()
                     End If
-                    If Not IsDBNull(dt(0).Item("VAT_value")) Then
-                        txtTax.Text = dt(0).Item("VAT_value").ToString()
+                    If Not IsDBNull(dt.Rows(0).Item("VAT_value")) Then
+                        txtTax.Text = dt.Rows(0).Item("VAT_value").ToString()
                     End If
 
                     Dim dblValues As Double = 0
@@ -1101,12 +1101,12 @@ Public Class Invoice
                         End If
                     Next
                     txtTotal.Text = dblValues
-                    txtTotalAmount.Text = dblValues + CDbl(dt(0).Item("VAT_value"))
-                    If Not IsDBNull(dt(0).Item("STUDENT_COURSE_ID")) Then
-                        hid_stu_course.Value = dt(0).Item("STUDENT_COURSE_ID").ToString()
+                    txtTotalAmount.Text = dblValues + CDbl(dt.Rows(0).Item("VAT_value"))
+                    If Not IsDBNull(dt.Rows(0).Item("STUDENT_COURSE_ID")) Then
+                        hid_stu_course.Value = dt.Rows(0).Item("STUDENT_COURSE_ID").ToString()
                     End If
-                    If Not IsDBNull(dt(0).Item("Paid_Amt")) Then
-                        hidPaidAmt.Value = dt(0).Item("Paid_Amt").ToString()
+                    If Not IsDBNull(dt.Rows(0).Item("Paid_Amt")) Then
+                        hidPaidAmt.Value = dt.Rows(0).Item("Paid_Amt").ToString()
                     End If
                 End If
             End If

@@ -1386,7 +1386,7 @@ Public Class Student
         btnSubmit.Visible = False
         Dim dtl As SqlClient.SqlDataReader
         Dim mst As New clsCommon
-        dtl = mst.GetUserActionRights(ModComm.FORMIDS.STUDENT_MASTER, Session("UserRoleId"))
+        dtl = mst.GetUserActionRights(ModComm.ScreenId.Student, Session("UserRoleId"))
         If Not dtl.HasRows Then
             Response.Redirect("HomePG.aspx")
         Else
@@ -1541,7 +1541,7 @@ Public Class Student
         Thumbnail.Height = "100"
     End Sub
     Private Sub advancesearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles advancesearch.Click
-        Response.Redirect("Search_Utility.aspx?FormID=" & FORMIDS.STUDENT_MASTER)
+        Response.Redirect("Search_Utility.aspx?FormID=" & ScreenId.Student)
     End Sub
     Private Sub fnemail(ByVal Stu_mst_id As Integer, ByVal course As Collection)
         ''This method is used to send the email to student when he enroll for new course
@@ -1585,7 +1585,7 @@ Public Class Student
                             dt_student_course1 = dt_student_course
                             For k As Int16 = 0 To dt_student_course1.Rows.Count - 1
                                 Dim dt As DataRow()
-                                dt = dt_student_course1.Select("STUDENT_COURSE_ID=" + dt_student(j)("STUDENT_COURSE_ID").ToString())
+                                dt = dt_student_course1.Select("STUDENT_COURSE_ID=" + dt_student.Rows(j)("STUDENT_COURSE_ID").ToString())
                                 Dim dws As DataRow() = dt
                                 If dt.Count > 0 Then
 
@@ -1644,8 +1644,8 @@ Public Class Student
             End If
         End If
         strbody = strbody + "<tr style=""border: medium solid #000000""> <td colspan=""3""><B>Login Credentials </B></td></tr>"
-        strbody = strbody + "<tr><td>Username</td><td>" + dt_student(0)("STUDENT_ID").ToString()
-        strbody = strbody + "<tr style=""border: medium solid #000000""><td>Password</td><td>" + dt_student(0)("birth").ToString().Replace("/", "")
+        strbody = strbody + "<tr><td>Username</td><td>" + dt_student.Rows(0)("STUDENT_ID").ToString()
+        strbody = strbody + "<tr style=""border: medium solid #000000""><td>Password</td><td>" + dt_student.Rows(0)("birth").ToString().Replace("/", "")
         strbody = strbody + "</table>"
         strbody1 = strbody1 + "</table>"
         mail.From = New System.Net.Mail.MailAddress(System.Configuration.ConfigurationManager.AppSettings("EMailFrom"))

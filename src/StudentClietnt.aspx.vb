@@ -44,10 +44,10 @@ Partial Public Class StudentClietnt
         student = objStudent.getStudent_Report(id)
 
         If student.Rows.Count > 0 Then
-            Dim fullName As String = student(0)("FIRST_NAME") + " " + student(0)("LAST_NAME")
+            Dim fullName As String = student.Rows(0)("FIRST_NAME") + " " + student.Rows(0)("LAST_NAME")
             lblname.Text = fullName.ToString()
-            lblstudent_id.Text = student(0)("STUDENT_ID").ToString()
-            lblDob.Text = student(0)("DOB")
+            lblstudent_id.Text = student.Rows(0)("STUDENT_ID").ToString()
+            lblDob.Text = student.Rows(0)("DOB")
 
         End If
 

@@ -101,7 +101,7 @@ Public Class clsCourse
 
     Public Function insert_values_course(ByVal cou_class As Couse_class) As Integer
         m_com_course = New SqlCommand
-        m_com_course.Connection = SQLHelper.SYTANIXSqlConnection
+        m_com_course.Connection = SQLHelper.igisqlconnection
         m_com_course.Transaction = SQLHelper.Transaction
         m_com_course.CommandType = CommandType.StoredProcedure
         m_com_course.CommandText = "COM_COURSE_MST_INS_SP"
@@ -155,7 +155,7 @@ Public Class clsCourse
     ''' </summary>
     Public Function update_values_course(ByVal cou_class As Couse_class) As Integer
         m_com_course = New SqlCommand
-        m_com_course.Connection = SQLHelper.SYTANIXSqlConnection
+        m_com_course.Connection = SQLHelper.igisqlconnection
         m_com_course.Transaction = SQLHelper.Transaction
         m_com_course.CommandType = CommandType.StoredProcedure
         m_com_course.CommandText = "COM_COURSE_MST_UP_SP"
@@ -184,7 +184,7 @@ Public Class clsCourse
     Public Function del_course(ByVal id As Integer, ByVal loc_id As Integer) As Integer
 
         m_com_course = New SqlCommand
-        m_com_course.Connection = SQLHelper.SYTANIXSqlConnection
+        m_com_course.Connection = SQLHelper.igisqlconnection
         m_com_course.Transaction = SQLHelper.Transaction
         m_com_course.CommandType = CommandType.StoredProcedure
         m_com_course.CommandText = "COM_COURSE_MST_DEL_SP"
@@ -391,7 +391,7 @@ Public Class clsCourse
     Public Function DeleteSchedule(ByVal id As Integer, ByVal loc_id As Integer) As Integer
         Dim temp As Integer
         m_com_course = New SqlCommand
-        m_com_course.Connection = SQLHelper.SYTANIXSqlConnection
+        m_com_course.Connection = SQLHelper.igisqlconnection
         m_com_course.Transaction = SQLHelper.Transaction
         m_com_course.CommandType = CommandType.StoredProcedure
         m_com_course.CommandText = "COM_COURSE_SCHEDULE_MST_DEL_SP"
@@ -431,7 +431,7 @@ Public Class clsCourse
             For i As Integer = 1 To CouSchedule.Count
                 Dim CouSchedule1 As Course_Sch_class = CType(CouSchedule(i), Course_Sch_class)
                 stdcomm = New SqlCommand
-                stdcomm.Connection = SQLHelper.SYTANIXSqlConnection
+                stdcomm.Connection = SQLHelper.igisqlconnection
                 stdcomm.Transaction = SQLHelper.Transaction
                 ' row_status picks the procedure. A DELETE row gets no CommandText and is skipped
                 ' by the Select below. Any status other than INSERT, UPDATE or DELETE reaches Case
@@ -472,7 +472,7 @@ Public Class clsCourse
 
     Public Function UpdateScheduleData(ByVal CouSchedule As Course_Sch_class) As Integer
         m_com_course = New SqlCommand
-        m_com_course.Connection = SQLHelper.SYTANIXSqlConnection
+        m_com_course.Connection = SQLHelper.igisqlconnection
         m_com_course.Transaction = SQLHelper.Transaction
         m_com_course.CommandType = CommandType.StoredProcedure
         m_com_course.CommandText = "COM_COURSE_SCHEDULE_MST_UP_SP"

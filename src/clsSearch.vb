@@ -89,7 +89,7 @@ Public Class clsSearch
         Dim varRecSaved As Integer
         Try
             mCommand = New SqlCommand
-            mCommand.CommandType = Data.CommandType.StoredProcedure
+            mCommand.CommandType = CommandType.StoredProcedure
             mCommand.CommandText = "SYTANIX_REPORT_MST_INS_SP"
             mCommand.Transaction = SQLHelper.Transaction
             mCommand.Connection = SQLHelper.igisqlconnection

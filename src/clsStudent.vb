@@ -355,7 +355,7 @@ Public Class clsStudent
                 RollbackTransaction()
                 Return result
             End If
-            CommitTransaction()
+            SQLHelper.CommitTransaction()
 
             Return result
 
@@ -403,7 +403,7 @@ Public Class clsStudent
 
             ' Commit happens only after all three steps return a code that is not negative. A zero
             ' from the course step, as with an empty course collection, counts as success.
-            CommitTransaction()
+            SQLHelper.CommitTransaction()
 
             ' On success the caller gets the new student id, not a status code.
             Return std_id

@@ -217,7 +217,7 @@ Public Class clsUserRole
                        .CommandType = CommandType.StoredProcedure
                        .CommandText = "SEC_USER_ROLE_OVERRIDE_MST_INS_SP"
                        .Transaction = SQLHelper.Transaction
-                       .Connection = SQLHelper.SYTANIXSqlConnection
+                       .Connection = SQLHelper.igisqlconnection
                        With .Parameters
                            ' A positive intMasterUserRoleId replaces the UserRoleId in every
                            ' record.
@@ -271,7 +271,7 @@ Public Class clsUserRole
                        ' commits or rolls back with the caller's BeginTransaction and Commit
                        ' pair.
                        .Transaction = SQLHelper.Transaction
-                       .Connection = SQLHelper.SYTANIXSqlConnection
+                       .Connection = SQLHelper.igisqlconnection
                        With .Parameters
                            ' When intMasterUserRoleId is positive it overrides every record's
                            ' UserRoleId; otherwise each record supplies its own. intMasterUserId
@@ -325,7 +325,7 @@ Public Class clsUserRole
                    .CommandType = CommandType.StoredProcedure
                    .CommandText = "SEC_USER_ROLE_MST_INS_SP"
                    .Transaction = SQLHelper.Transaction
-                   .Connection = SQLHelper.SYTANIXSqlConnection
+                   .Connection = SQLHelper.igisqlconnection
                    With .Parameters
                        .Add(New SqlParameter("@User_Role_Name", SqlDbType.VarChar)).Value = ModComm.FormatCharData(RecUserRole.UserRoleName)
                        .Add(New SqlParameter("@User_Role_Description", SqlDbType.VarChar)).Value = ModComm.FormatCharData(RecUserRole.UserRoleDescription)
@@ -467,7 +467,7 @@ Public Class clsUserRole
                .CommandType = CommandType.StoredProcedure
                .CommandText = "SEC_USER_ROLE_MST_DEL_SP"
                .Transaction = SQLHelper.Transaction
-               .Connection = SQLHelper.SYTANIXSqlConnection
+               .Connection = SQLHelper.igisqlconnection
                With .Parameters
                    ' The role id is sent as VarChar, matching the String parameter type.
                    .Add(New SqlParameter("@USER_ROLE_ID", SqlDbType.VarChar)).Value = userRoleId
@@ -494,7 +494,7 @@ Public Class clsUserRole
                    .CommandType = CommandType.StoredProcedure
                    .CommandText = "SEC_USER_TO_USER_ROLE_MST_DEL_SP"
                    .Transaction = SQLHelper.Transaction
-                   .Connection = SQLHelper.SYTANIXSqlConnection
+                   .Connection = SQLHelper.igisqlconnection
                    With .Parameters
                        .Add(New SqlParameter("@USER_ROLE_ID", SqlDbType.VarChar)).Value = intUserRoleId
                        .Add(New SqlParameter("@MESSAGE", SqlDbType.Int)).Value = 1
@@ -522,7 +522,7 @@ Public Class clsUserRole
                    .CommandType = CommandType.StoredProcedure
                    .CommandText = "SEC_USER_ROLE_ACTION_DEL_SP"
                    .Transaction = SQLHelper.Transaction
-                   .Connection = SQLHelper.SYTANIXSqlConnection
+                   .Connection = SQLHelper.igisqlconnection
                    With .Parameters
                        .Add(New SqlParameter("@USER_ROLE_ID", SqlDbType.VarChar)).Value = intUserRoleId
                        .Add(New SqlParameter("@MESSAGE", SqlDbType.Int)).Value = 1
@@ -554,7 +554,7 @@ Public Class clsUserRole
                    .CommandType = CommandType.StoredProcedure
                    .CommandText = "SEC_USER_ROLE_TO_OVERRIDE_MST_DEL_SP"
                    .Transaction = SQLHelper.Transaction
-                   .Connection = SQLHelper.SYTANIXSqlConnection
+                   .Connection = SQLHelper.igisqlconnection
                    With .Parameters
                        .Add(New SqlParameter("@USER_ROLE_ID", SqlDbType.VarChar)).Value = intUserRoleId
                        .Add(New SqlParameter("@MESSAGE", SqlDbType.Int)).Value = 1
@@ -742,7 +742,7 @@ Public Class clsUserRole
                    .CommandType = CommandType.StoredProcedure
                    .CommandText = "SEC_USER_ROLE_MST_UPD_SP"
                    .Transaction = SQLHelper.Transaction
-                   .Connection = SQLHelper.SYTANIXSqlConnection
+                   .Connection = SQLHelper.igisqlconnection
                    With .Parameters
                        ' Unlike InsertUserRole, no @MACHINE_NAME or @LOCATION_ID is sent here.
                        .Add(New SqlParameter("@User_Role_Id", SqlDbType.Int)).Value = RecUserRole.UserRoleId
