@@ -254,6 +254,7 @@ Namespace Telerik.Web.UI
         End Sub
     End Class
 
+    <ParseChildren(False), PersistChildren(True)>
     Public Class RadMultiPage
         Inherits WebControl
         Implements IPostBackDataHandler
