@@ -43,7 +43,7 @@ start() {
     database
     started tds || { nohup dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll 14330 >"$RUN/tds.log" 2>&1 & echo $! >"$RUN/tds.pid"; }
     for port in 25 587; do
-        started smtp$port || { nohup python3 -m aiosmtpd -n -l 127.0.0.1:$port -c aiosmtpd.handlers.Mailbox "$RUN/mail" \
+        started smtp$port || { nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:$port -c aiosmtpd.handlers.Mailbox "$RUN/mail" \
             >"$RUN/smtp$port.log" 2>&1 & echo $! >"$RUN/smtp$port.pid"; }
     done
     started fastcgi || { (cd src && MONO_IOMAP=all PATH="$ROOT/host:$PATH" nohup fastcgi-mono-server4 \
