@@ -2,6 +2,9 @@ Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
 
+' The site keeps one connection and one pending transaction for the whole process, so tests run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Drives the running site over HTTP as a browser does: cookies, redirects, and WebForms postbacks.
 Public Class Browser
     Public Shared ReadOnly BaseUrl As String = If(Environment.GetEnvironmentVariable("CALRIVEX_URL"), "http://127.0.0.1:8080/")
