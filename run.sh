@@ -39,7 +39,7 @@ started() { [ -f "$RUN/$1.pid" ] && kill -0 "$(cat "$RUN/$1.pid")" 2>/dev/null; 
 start() {
     install
     build
-    mkdir -p "$RUN/tmp" "$RUN/mail" src/PDF src/Images/Students src/Diamond_Pictures
+    mkdir -p "$RUN/tmp" "$RUN/mail/tmp" "$RUN/mail/new" "$RUN/mail/cur" src/PDF src/Images/Students src/Diamond_Pictures
     database
     started tds || { nohup dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll 14330 >"$RUN/tds.log" 2>&1 & echo $! >"$RUN/tds.pid"; }
     for port in 25 587; do

@@ -15,7 +15,7 @@ CREATE OR REPLACE FUNCTION get_loginuser_details(user_name citext DEFAULT NULL, 
 RETURNS TABLE (user_id integer, username citext, user_login_name citext, user_role_id text, school_mst_id text,
                user_status_type_id integer, form_name citext, record_modified_count integer) LANGUAGE sql AS $$
   SELECT u.User_Id, coalesce(u.Username, u.User_Login_Name), u.User_Login_Name,
-         (SELECT string_agg(r.User_Role_Id::text, ',' ORDER BY r.User_Role_Id) FROM SEC_USER_TO_USER_ROLE_MST_T r WHERE r.User_Id = u.User_Id),
+         (SELECT coalesce(string_agg(r.User_Role_Id::text, ',' ORDER BY r.User_Role_Id), '') FROM SEC_USER_TO_USER_ROLE_MST_T r WHERE r.User_Id = u.User_Id),
          (SELECT coalesce(string_agg(s.Sch_Mst_Id::text, '_' ORDER BY s.Sch_Mst_Id), '') FROM SEC_USER_TO_SCHOOL_MST_T s WHERE s.User_Id = u.User_Id),
          u.User_Status_Type_Id, sc.Form_Name, coalesce(u.Record_Modified_Count, 0)
   FROM SEC_USER_MST_T u LEFT JOIN SEC_SCREEN_MST_T sc ON sc.Screen_Id = u.Default_Screen
@@ -39,23 +39,30 @@ RETURNS TABLE (action_id integer) LANGUAGE sql AS $$
 
 CREATE OR REPLACE FUNCTION sec_user_pwd_up_sp(m_user_id integer DEFAULT NULL, m_login_password citext DEFAULT NULL, m_rmc integer DEFAULT NULL,
   m_modified_by citext DEFAULT NULL, m_location_mst_id integer DEFAULT NULL, m_machine_name citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   UPDATE SEC_USER_MST_T SET User_Login_Password = m_login_password, Record_Modified_Count = m_rmc, Modified_By = m_modified_by,
          Modified_On = now(), Machine_Name = m_machine_name WHERE User_Id = m_user_id;
   message := CASE WHEN FOUND THEN m_user_id ELSE 0 END;
 END $$;
 
 -- ===== User.aspx =====
+DROP TYPE IF EXISTS sec_user_row CASCADE;
+CREATE TYPE sec_user_row AS (user_id integer, user_login_name citext);
+DROP TYPE IF EXISTS sec_user_dtl_row CASCADE;
+CREATE TYPE sec_user_dtl_row AS (user_id integer, user_login_name citext, user_login_password citext, user_status_type_id integer,
+  default_screen integer, default_tab integer, rmc integer, school_mst_id text);
+DROP TYPE IF EXISTS sec_user_role_row CASCADE;
+CREATE TYPE sec_user_role_row AS (userroleid integer, userrolename citext, userroledescription citext, rmc integer);
 CREATE OR REPLACE FUNCTION sec_user_mst_search_sp(username citext DEFAULT '', user_id bigint DEFAULT 0, status integer DEFAULT 0)
-RETURNS TABLE (user_id integer, user_login_name citext) LANGUAGE sql AS $$
+RETURNS SETOF sec_user_row LANGUAGE sql AS $$
   SELECT u.User_Id, u.User_Login_Name FROM SEC_USER_MST_T u
   WHERE (coalesce($1, '') = '' OR u.User_Login_Name LIKE $1 || '%') AND (coalesce($2, 0) = 0 OR u.User_Id = $2)
     AND (coalesce($3, 0) = 0 OR u.User_Status_Type_Id = $3)
   ORDER BY u.User_Login_Name $$;
 
 CREATE OR REPLACE FUNCTION sec_user_mst_get_sp(username citext DEFAULT '', user_id bigint DEFAULT 0, status integer DEFAULT 0)
-RETURNS TABLE (user_id integer, user_login_name citext, user_login_password citext, user_status_type_id integer,
-               default_screen integer, default_tab integer, rmc integer, school_mst_id text) LANGUAGE sql AS $$
+RETURNS SETOF sec_user_dtl_row LANGUAGE sql AS $$
   SELECT u.User_Id, u.User_Login_Name, u.User_Login_Password, u.User_Status_Type_Id, u.Default_Screen, coalesce(u.Default_Tab, 0),
          coalesce(u.Record_Modified_Count, 0),
          (SELECT coalesce(string_agg(s.Sch_Mst_Id::text, '_' ORDER BY s.Sch_Mst_Id), '') FROM SEC_USER_TO_SCHOOL_MST_T s WHERE s.User_Id = u.User_Id)
@@ -92,14 +99,15 @@ RETURNS TABLE ("count" integer) LANGUAGE sql AS $$
   WHERE u.User_Login_Name = $3 OR (coalesce($1, '') ~ '^[0-9]+$' AND u.Employee_Id = $1::text::integer) $$;
 
 CREATE OR REPLACE FUNCTION sec_user_schools_set(uid integer, sch_mst_id citext) RETURNS void LANGUAGE sql AS $$
-  DELETE FROM SEC_USER_TO_SCHOOL_MST_T WHERE User_Id = uid;
+  DELETE FROM SEC_USER_TO_SCHOOL_MST_T t WHERE t.User_Id = $1;
   INSERT INTO SEC_USER_TO_SCHOOL_MST_T (User_Id, Sch_Mst_Id)
-  SELECT DISTINCT uid, trim(x)::integer FROM unnest(string_to_array(coalesce(sch_mst_id, '')::text, '_')) x WHERE trim(x) ~ '^[0-9]+$' $$;
+  SELECT DISTINCT $1, trim(x)::integer FROM unnest(string_to_array(coalesce($2, '')::text, '_')) x WHERE trim(x) ~ '^[0-9]+$' $$;
 
 CREATE OR REPLACE FUNCTION sec_user_mst_ins_sp(login_name citext DEFAULT NULL, login_password citext DEFAULT NULL, user_status_id integer DEFAULT NULL,
   grp_id citext DEFAULT NULL, entered_by citext DEFAULT NULL, modified_by citext DEFAULT NULL, machine_name citext DEFAULT NULL,
   rmc integer DEFAULT 1, location_id integer DEFAULT NULL, default_screen integer DEFAULT 0, sch_mst_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   -- a default page must be a screen the chosen groups have rights on
   IF coalesce(default_screen, 0) <> 0 AND NOT EXISTS (SELECT 1 FROM SEC_USER_ROLE_ACTION_MST_T a
        WHERE a.Screen_Id = default_screen AND a.User_Role_Id = ANY (sec_role_list(grp_id))) THEN
@@ -116,7 +124,8 @@ END $$;
 CREATE OR REPLACE FUNCTION sec_user_mst_up_s_sp(user_id integer DEFAULT NULL, login_name citext DEFAULT NULL, user_status_id citext DEFAULT NULL,
   modified_by citext DEFAULT NULL, rmc integer DEFAULT NULL, location_id integer DEFAULT NULL, default_screen integer DEFAULT 0,
   sch_mst_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   UPDATE SEC_USER_MST_T u SET User_Login_Name = coalesce(login_name, u.User_Login_Name),
          User_Status_Type_Id = coalesce(nullif(user_status_id, '')::text::integer, u.User_Status_Type_Id),
          Default_Screen = coalesce(default_screen, 0), Record_Modified_Count = rmc, Location_Mst_Id = location_id,
@@ -130,7 +139,8 @@ END $$;
 CREATE OR REPLACE FUNCTION sec_user_mst_up_sp(user_id integer DEFAULT NULL, login_name citext DEFAULT NULL, login_password citext DEFAULT NULL,
   user_status_id citext DEFAULT NULL, modified_by citext DEFAULT NULL, rmc integer DEFAULT NULL, location_id integer DEFAULT NULL,
   default_screen integer DEFAULT 0, sch_mst_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   message := sec_user_mst_up_s_sp($1, login_name, user_status_id, modified_by, rmc, location_id, default_screen, sch_mst_id);
   IF message > 0 AND coalesce(login_password, '') <> '' THEN
     UPDATE SEC_USER_MST_T u SET User_Login_Password = login_password WHERE u.User_Id = $1;
@@ -138,23 +148,26 @@ LANGUAGE plpgsql AS $$ BEGIN
 END $$;
 
 CREATE OR REPLACE FUNCTION sec_user_mst_del_sp(user_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ DECLARE uid integer := nullif($1, '')::text::integer; BEGIN
-  DELETE FROM SEC_USER_TO_SCHOOL_MST_T WHERE User_Id = uid;
-  DELETE FROM SEC_USER_TO_DEPARTMENT_MST_T WHERE User_Id = uid;
-  DELETE FROM SEC_USER_MST_T WHERE User_Id = uid;
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+DECLARE uid integer := nullif($1, '')::text::integer; BEGIN
+  DELETE FROM SEC_USER_TO_SCHOOL_MST_T t WHERE t.User_Id = uid;
+  DELETE FROM SEC_USER_TO_DEPARTMENT_MST_T t WHERE t.User_Id = uid;
+  DELETE FROM SEC_USER_MST_T t WHERE t.User_Id = uid;
   message := CASE WHEN FOUND THEN uid ELSE 0 END;
 END $$;
 
 CREATE OR REPLACE FUNCTION sec_user_to_user_role_mst_del1_sp(user_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
-  DELETE FROM SEC_USER_TO_USER_ROLE_MST_T WHERE User_Id = nullif($1, '')::text::integer;
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
+  DELETE FROM SEC_USER_TO_USER_ROLE_MST_T t WHERE t.User_Id = nullif($1, '')::text::integer;
   GET DIAGNOSTICS message = ROW_COUNT;
 END $$;
 
 CREATE OR REPLACE FUNCTION sec_user_to_user_role_mst_ins_sp(user_role_id integer DEFAULT NULL, user_id integer DEFAULT NULL,
   user_user_role_status citext DEFAULT 'Y', entered_by citext DEFAULT NULL, modified_by citext DEFAULT NULL, location_id integer DEFAULT NULL,
   machine_name citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   INSERT INTO SEC_USER_TO_USER_ROLE_MST_T (User_Role_Id, User_Id, User_User_Role_Status, Location_Mst_Id, Entered_By, Modified_By, Modified_On, Machine_Name)
   VALUES ($1, $2, user_user_role_status, location_id, entered_by, modified_by, now(), machine_name)
   RETURNING User_User_Role_Id INTO message;
@@ -162,7 +175,7 @@ END $$;
 
 -- ===== User_Group.aspx =====
 CREATE OR REPLACE FUNCTION user_role_mst_get_sp(userroleid bigint DEFAULT 0, username citext DEFAULT '')
-RETURNS TABLE (userroleid integer, userrolename citext, userroledescription citext, rmc integer) LANGUAGE sql AS $$
+RETURNS SETOF sec_user_role_row LANGUAGE sql AS $$
   SELECT r.User_Role_Id, r.User_Role_Name, coalesce(r.User_Role_Description, ''), coalesce(r.Record_Modified_Count, 0)
   FROM SEC_USER_ROLE_MST_T r
   WHERE (coalesce($1, 0) = 0 OR r.User_Role_Id = $1) AND (coalesce($2, '') = '' OR r.User_Role_Name = $2)
@@ -178,7 +191,8 @@ RETURNS TABLE (userid integer, username citext, selected integer) LANGUAGE sql A
 CREATE OR REPLACE FUNCTION sec_user_role_mst_ins_sp(user_role_name citext DEFAULT NULL, user_role_description citext DEFAULT NULL,
   entered_by citext DEFAULT NULL, modified_by citext DEFAULT NULL, machine_name citext DEFAULT NULL, user_role_system citext DEFAULT 'N',
   location_id integer DEFAULT NULL, rmc integer DEFAULT 1, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   INSERT INTO SEC_USER_ROLE_MST_T (User_Role_Name, User_Role_Description, User_Role_System, Location_Mst_Id, Record_Modified_Count,
          Entered_By, Modified_By, Modified_On, Machine_Name)
   VALUES ($1, $2, coalesce($6, 'N'), location_id, rmc, entered_by, modified_by, now(), machine_name)
@@ -188,7 +202,8 @@ END $$;
 CREATE OR REPLACE FUNCTION sec_user_role_mst_upd_sp(user_role_id integer DEFAULT NULL, user_role_name citext DEFAULT NULL,
   user_role_description citext DEFAULT NULL, entered_by citext DEFAULT NULL, modified_by citext DEFAULT NULL,
   user_role_system citext DEFAULT NULL, rmc integer DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   UPDATE SEC_USER_ROLE_MST_T r SET User_Role_Name = coalesce($2, r.User_Role_Name), User_Role_Description = $3,
          Record_Modified_Count = rmc, Modified_By = modified_by, Modified_On = now()
   WHERE r.User_Role_Id = $1;
@@ -196,21 +211,24 @@ LANGUAGE plpgsql AS $$ BEGIN
 END $$;
 
 CREATE OR REPLACE FUNCTION sec_user_to_user_role_mst_del_sp(user_role_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
-  DELETE FROM SEC_USER_TO_USER_ROLE_MST_T WHERE User_Role_Id = nullif($1, '')::text::integer;
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
+  DELETE FROM SEC_USER_TO_USER_ROLE_MST_T t WHERE t.User_Role_Id = nullif($1, '')::text::integer;
   GET DIAGNOSTICS message = ROW_COUNT;
 END $$;
 
 CREATE OR REPLACE FUNCTION sec_user_role_action_del_sp(user_role_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
-  DELETE FROM SEC_USER_ROLE_ACTION_MST_T WHERE User_Role_Id = nullif($1, '')::text::integer;
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
+  DELETE FROM SEC_USER_ROLE_ACTION_MST_T t WHERE t.User_Role_Id = nullif($1, '')::text::integer;
   GET DIAGNOSTICS message = ROW_COUNT;
 END $$;
 
 -- a system group (the super user) is not deleted
 CREATE OR REPLACE FUNCTION sec_user_role_mst_del_sp(user_role_id citext DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ DECLARE rid integer := nullif($1, '')::text::integer; BEGIN
-  DELETE FROM SEC_USER_ROLE_MST_T WHERE User_Role_Id = rid AND coalesce(User_Role_System, 'N') <> 'Y';
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+DECLARE rid integer := nullif($1, '')::text::integer; BEGIN
+  DELETE FROM SEC_USER_ROLE_MST_T t WHERE t.User_Role_Id = rid AND coalesce(t.User_Role_System, 'N') <> 'Y';
   message := CASE WHEN FOUND THEN rid ELSE -1 END;
 END $$;
 
@@ -243,7 +261,8 @@ RETURNS TABLE (cnt integer) LANGUAGE sql AS $$
 
 CREATE OR REPLACE FUNCTION sec_user_role_action_mst_del_sp(roleid integer DEFAULT NULL, moduleid integer DEFAULT NULL, screentype citext DEFAULT NULL,
   OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   DELETE FROM SEC_USER_ROLE_ACTION_MST_T r WHERE r.User_Role_Id = roleid AND r.Screen_Id IN (SELECT sec_module_screens(moduleid, screentype));
   GET DIAGNOSTICS message = ROW_COUNT;
 END $$;
@@ -251,7 +270,8 @@ END $$;
 CREATE OR REPLACE FUNCTION sec_user_role_action_mst_ins(m_user_role_id integer DEFAULT NULL, m_screen_id integer DEFAULT NULL,
   m_action_id integer DEFAULT NULL, m_entered_by citext DEFAULT NULL, m_modified_by citext DEFAULT NULL, machine_name citext DEFAULT NULL,
   location_mst_id integer DEFAULT NULL, OUT message integer)
-LANGUAGE plpgsql AS $$ BEGIN
+LANGUAGE plpgsql AS $$ #variable_conflict use_variable
+BEGIN
   INSERT INTO SEC_USER_ROLE_ACTION_MST_T (User_Role_Id, Screen_Id, Action_Id, Location_Mst_Id, Entered_By, Modified_By, Modified_On, Machine_Name)
   VALUES (m_user_role_id, m_screen_id, m_action_id, location_mst_id, m_entered_by, m_modified_by, now(), machine_name)
   RETURNING User_Role_Action_Id INTO message;
@@ -259,4 +279,4 @@ END $$;
 
 -- a school for the users' school list (id clear of other seeds)
 INSERT INTO COM_SYTANIX_SCHOOL_MST_T (SCH_MST_ID, Location_Mst_Id, SCHOOL_NAME, SCHOOL_LOC, Entered_By)
-VALUES (901, 1, 'Head Office School', 'Head Office', 'admin');
+VALUES (901, 1, 'Head Office School', 'Head Office', 'admin') ON CONFLICT DO NOTHING;

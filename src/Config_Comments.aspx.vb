@@ -142,7 +142,7 @@ Partial Public Class Config_Comments
         objentity.MACHINE_NAME = Session("Machine_Name")
         objentity.COMMENT_TYPE = ddlComments.SelectedValue
         If chkDefault.Checked = True Then
-            objentity.FLAG = "N"
+            objentity.FLAG = "Y"
         Else
             objentity.FLAG = "N"
         End If
@@ -298,6 +298,7 @@ Partial Public Class Config_Comments
             txtCom4.Text = ""
             btnNew.Enabled = True
             Dt = DirectCast(ViewState("Comments"), DataTable)
+            NewSelect += gvConfgComm.PageIndex * gvConfgComm.PageSize
             If Not IsDBNull(Dt.Rows(NewSelect).Item("COMMENT_NAME")) Then
                 txtName.Text = CType(Dt.Rows(NewSelect).Item("COMMENT_NAME"), String)
             Else

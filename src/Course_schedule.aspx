@@ -24,8 +24,8 @@ function addEventToControls() { }
 <tr><td>Contact</td><td><asp:TextBox ID="txtContact" runat="server" /></td>
 <td>Amount</td><td><asp:DropDownList ID="ddlCurr" runat="server" /> <asp:TextBox ID="txtAmt" runat="server" /></td></tr>
 <tr><td>VAT</td><td><asp:TextBox ID="txtVat" runat="server" /> <asp:RadioButton ID="rdoVatY" runat="server" GroupName="hvat" Text="Yes" /><asp:RadioButton ID="rdoVatN" runat="server" GroupName="hvat" Text="No" /></td>
-<td>From / To</td><td><asp:TextBox ID="txtFrDate" runat="server" /><ajaxToolkit:CalendarExtender ID="cal_st" runat="server" TargetControlID="txtFrDate" />
-<asp:TextBox ID="txtToDate" runat="server" /><ajaxToolkit:CalendarExtender ID="Calend" runat="server" TargetControlID="txtToDate" /></td></tr>
+<td>From / To</td><td><asp:TextBox ID="txtFrDate" runat="server" /><ajaxToolkit:CalendarExtender ID="cal_st" runat="server" TargetControlID="txtFrDate" Format="dd/MM/yyyy" />
+<asp:TextBox ID="txtToDate" runat="server" /><ajaxToolkit:CalendarExtender ID="Calend" runat="server" TargetControlID="txtToDate" Format="dd/MM/yyyy" /></td></tr>
 <tr><td>Duration</td><td><asp:TextBox ID="txtDuration" runat="server" /> <asp:RadioButton ID="rdDay" runat="server" GroupName="hdur" Text="Day/s" /><asp:RadioButton ID="rdWeek" runat="server" GroupName="hdur" Text="Week/s" /><asp:RadioButton ID="rdMonth" runat="server" GroupName="hdur" Text="Month/s" /></td>
 <td>Hours</td><td><asp:TextBox ID="txtHours" runat="server" /> <asp:RadioButton ID="rdHalf" runat="server" GroupName="hhf" Text="Half Day" /><asp:RadioButton ID="rdFull" runat="server" GroupName="hhf" Text="Full Day" />
 <ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender1" runat="server" TargetControlID="txtHours" /></td></tr>

@@ -137,6 +137,7 @@ Partial Class Course_schedule
             hidRMC.Value = dtr.Item("Record_Modified_Count")
         End While
         dtr.Close()
+        ddlCourse_SelectedIndexChanged(Nothing, Nothing)
     End Sub
 
     Private Function GetScheduleCol() As clsCourse.Course_Sch_class

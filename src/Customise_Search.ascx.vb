@@ -266,6 +266,8 @@ Public Class Customise_Search
         rdStrNull.Checked = False
         rdStrOneOf.Checked = False
         rdStrStart.Checked = False
+        rdStrEqualTo.Checked = False
+        rdStrNotEqualTo.Checked = False
         rdNumBetween.Checked = False
         rdNumEqual.Checked = False
         rdNumGreater.Checked = False
@@ -1034,7 +1036,7 @@ Public Class Customise_Search
                 If txtSelCon.Text.Trim = "" Then
                     sbQuery.Append(strHQuery)
                 Else
-                    sbQuery.Append(strCond)
+                    sbQuery.Append(" WHERE " + strCond)
                     txtSelCon.Text = ""
                 End If
                 Dim strSort As String = ""
@@ -1072,7 +1074,7 @@ Public Class Customise_Search
 
                 If Not txtReportName.Text.Trim = "" Then
                     Dim resultRep As Integer = 0
-                    resultRep = objSearch.fnSaveReport(Request.QueryString("FormID"), txtReportName.Text.Trim, sbQuery.ToString, ViewState("strQ").ToString, System.Convert.ToInt32(Session("UserId")), Session("MACHINE_NAME").ToString)
+                    resultRep = objSearch.fnSaveReport(Request.QueryString("FormID"), txtReportName.Text.Trim, sbQuery.ToString(0, sbQuery.Length - strSort.Length), ViewState("strQ").ToString, System.Convert.ToInt32(Session("UserId")), Session("MACHINE_NAME").ToString)
 
                     If resultRep > 0 Then
                         Response.Redirect("search_result.aspx?FormID=" + Request.QueryString("FormID"))

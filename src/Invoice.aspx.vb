@@ -875,7 +875,6 @@ Public Class Invoice
             oSmtp.UseDefaultCredentials = False
             oSmtp.DeliveryMethod = SmtpDeliveryMethod.Network
             oSmtp.Credentials = New NetworkCredential(userName, password)
-            oSmtp.ServicePoint.MaxIdleTime = 1
             oSmtp.Send(oMsg)
             oMsg.Dispose()
 
@@ -1074,9 +1073,9 @@ Public Class Invoice
                             End If
                         End If
                     Else
-                        If gvInvoice.Rows.Count >= 3 Then
-                            CType(gvInvoice.Rows(2).FindControl("txtDesc"), TextBox).Text = ""
-                            CType(gvInvoice.Rows(2).FindControl("txtAmt"), TextBox).Text = ""
+                        If gvInvoice.Rows.Count >= 4 Then
+                            CType(gvInvoice.Rows(3).FindControl("txtDesc"), TextBox).Text = ""
+                            CType(gvInvoice.Rows(3).FindControl("txtAmt"), TextBox).Text = ""
                             btnDeleteRow_Click(Nothing, Nothing)
                         Else
                             If gvInvoice.Rows.Count >= 4 Then

@@ -39,7 +39,7 @@ Partial Public Class LoginClient
                 Session("UserId") = _obj("Student_Id")
                 StudentID = _obj("Student_Mst_Id")
 
-                URL = "StudentProfile.aspx?id=" + StudentID
+                URL = "StudentClietnt.aspx?id=" + StudentID
 
                 Response.Redirect(URL)
 

@@ -285,8 +285,9 @@ Partial Public Class MiscNoType
                         Return up_value
                     End If
                     Return up_value
-                ElseIf insert_return = -2 Then
-                    Return -2
+                Else
+                    SQLHelper.RollbackTransaction()
+                    Return insert_return
                 End If
 
 

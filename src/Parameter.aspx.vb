@@ -916,6 +916,7 @@ Partial Public Class Parameter
             dtrw2("Lookup_Value_Name") = ""
             dtrw2("Lookup_UK_Spelling") = ""
             dtrw2("Lookup_Short_Name") = ""
+            dtrw2("Status") = "Y"
             dt.Rows.Add(dtrw2)
         End If
         ViewState("grid_table") = dt

@@ -12,8 +12,8 @@ function DeleteRows() {
 <tr><td>School</td><td><asp:DropDownList ID="ddlschool" runat="server" AutoPostBack="true" /></td>
 <td>Course</td><td><asp:DropDownList ID="ddlCourse" runat="server" /></td></tr>
 <tr><td>City</td><td><asp:TextBox ID="txtCity" runat="server" /><input type="hidden" id="hidCityId" runat="server" /></td></tr>
-<tr><td>Start Date</td><td><asp:TextBox ID="txtFrDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender1" runat="server" TargetControlID="txtFrDate" /><ajaxToolkit:CalendarExtender ID="Cal_Start" runat="server" TargetControlID="txtFrDate" /></td>
-<td>End Date</td><td><asp:TextBox ID="txtToDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender2" runat="server" TargetControlID="txtToDate" /><ajaxToolkit:CalendarExtender ID="cal_End" runat="server" TargetControlID="txtToDate" /></td></tr>
+<tr><td>Start Date</td><td><asp:TextBox ID="txtFrDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender1" runat="server" TargetControlID="txtFrDate" /><ajaxToolkit:CalendarExtender ID="Cal_Start" runat="server" TargetControlID="txtFrDate" Format="dd/MM/yyyy" /></td>
+<td>End Date</td><td><asp:TextBox ID="txtToDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender2" runat="server" TargetControlID="txtToDate" /><ajaxToolkit:CalendarExtender ID="cal_End" runat="server" TargetControlID="txtToDate" Format="dd/MM/yyyy" /></td></tr>
 </table>
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" />
 <asp:Button ID="btnCouSearch" runat="server" Text="Search" />
@@ -23,7 +23,7 @@ function DeleteRows() {
 <asp:GridView ID="gvCourse" runat="server" AutoGenerateColumns="false" DataKeyNames="Course_schedule_Id" AllowPaging="true" PageSize="5" AllowSorting="true">
 <Columns>
 <asp:TemplateField><ItemTemplate><asp:CheckBox ID="cust_grid_check" runat="server" /></ItemTemplate></asp:TemplateField>
-<asp:HyperLinkField DataTextField="Course_Name" DataNavigateUrlFields="Course_schedule_Id" DataNavigateUrlFormatString="Course_schedule.aspx?SchId={0}" HeaderText="Course" SortExpression="Course_Name" />
+<asp:TemplateField HeaderText="Course" SortExpression="Course_Name"><ItemTemplate><asp:HyperLink ID="lnkSchedule" runat="server" NavigateUrl='<%# "Course_schedule.aspx?SchId=" & Eval("Course_schedule_Id") %>' Text='<%# Eval("Course_Name") %>' /></ItemTemplate></asp:TemplateField>
 <asp:BoundField DataField="SCHOOL_LOC" HeaderText="School" SortExpression="SCHOOL_LOC" />
 <asp:BoundField DataField="START_DATE" HeaderText="Start Date" SortExpression="START_DATE" />
 <asp:BoundField DataField="END_DATE" HeaderText="End Date" SortExpression="END_DATE" />

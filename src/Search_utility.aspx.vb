@@ -18,7 +18,7 @@ Public Class Search_utility
 #End Region
 #Region "Private Sub btn_reset_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_reset.Click"
     Private Sub btn_reset_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_reset.Click
-        Response.Redirect("search_utility.aspx")
+        Response.Redirect("search_utility.aspx?FormID=" + Request.QueryString("FormID"))
     End Sub
 #End Region
 End Class

@@ -14,7 +14,7 @@ function CheckFields(pwd) {
 function ValidForm() { return CheckFields(true) && CheckCode(); }
 function ValidForm_S() { return CheckFields(false); }
 function CheckCode() {
-    var r = User.fnCheckCode('', <%= Val(Session("LocationId")) %>, el('txtLoginName').value);
+    var r = User.fnCheckCode('', '<%= Session("LocationId") %>', el('txtLoginName').value);
     if (r.value > 0) { cntrl = pref_id + 'txtLoginName'; ShowMsgBox('User Already Exist'); return false; }
     return true;
 }

@@ -17,7 +17,7 @@ function addEventToControls() { var t = document.getElementById(pref_id + 'txtDe
 <td valign="top">
 <table>
 <tr><td>Group Name</td><td><asp:TextBox ID="txtGroupName" runat="server" MaxLength="50" /></td></tr>
-<tr><td>Description</td><td><asp:TextBox ID="txtDescription" runat="server" TextMode="MultiLine" /></td></tr>
+<tr><td>Description</td><td><asp:TextBox ID="txtDescription" runat="server" MaxLength="200" /></td></tr>
 </table>
 <asp:GridView ID="gdUsers" runat="server" AutoGenerateColumns="false">
 <Columns>

@@ -96,7 +96,7 @@ Partial Public Class parameter_index
                 par_record_count = mids(1)
                 par_record_count += 1
 
-                If ViewState("isGlobal").ToString() = "True" Then
+                If ViewState("isGlobal") = "True" Then
 
                     k = parameter_class.update_parameter_global_index_real(par_id, countx, par_record_count, Session.Item("MACHINE_NAME").ToString(), Session.Item("UserId").ToString())
                 Else
@@ -157,7 +157,7 @@ Partial Public Class parameter_index
 
     Protected Sub btn_back_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_back.Click
         If Request.Item("page") = 1 Then
-            Response.Redirect("Parameter.aspx")
+            Response.Redirect("Parameter.aspx?srvr=" + Request.Item("pageid").ToString())
         ElseIf Request.Item("page") = 2 Then
             Response.Redirect("department.aspx?query=y")
         End If

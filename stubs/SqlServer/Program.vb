@@ -11,7 +11,7 @@ Module Program
         Dim port = If(args.Length > 0, Integer.Parse(args(0)), 14330)
         Dim cs = If(args.Length > 1, args(1), If(Environment.GetEnvironmentVariable("PG_CONNECTION"),
             "Host=127.0.0.1;Port=5432;Username=calrivex;Password=calrivex;Database=calrivex"))
-        PgConnectionString = New NpgsqlConnectionStringBuilder(cs) With {.Options = "-c DateStyle=ISO,DMY", .Pooling = False}.ConnectionString
+        PgConnectionString = New NpgsqlConnectionStringBuilder(cs) With {.Options = "-c DateStyle=ISO,DMY", .Pooling = True, .MaxPoolSize = 80}.ConnectionString
         Encoding.RegisterProvider(CodePagesEncodingProvider.Instance)
         Globalization.CultureInfo.DefaultThreadCurrentCulture = Globalization.CultureInfo.InvariantCulture
         Try
@@ -204,6 +204,13 @@ Public Class Session
             W.ErrorToken(If(TryCast(ex, PostgresException)?.MessageText, ex.Message))
             W.Done(If(isRpc, &HFE, &HFD), 2, 0, 0)
         End Try
+        Release()
+    End Sub
+
+    ' Outside a transaction the PostgreSQL connection goes back to Npgsql's pool, so client connections
+    ' that the site leaves open hold no server connection.
+    Sub Release()
+        If Not InTran Then pgConn?.Dispose() : pgConn = Nothing
     End Sub
 
     Sub TransactionRequest()
@@ -237,6 +244,7 @@ Public Class Session
             W.ErrorToken(If(TryCast(ex, PostgresException)?.MessageText, ex.Message))
             W.Done(&HFD, 2, 0, 0)
         End Try
+        Release()
     End Sub
 
     Sub BeginTran()

@@ -156,6 +156,7 @@ CREATE OR REPLACE FUNCTION ts_date(date, integer DEFAULT 0) RETURNS date LANGUAG
 
     ' The T-SQL forms the site's SQL text uses, in their PostgreSQL spelling (string literals are masked).
     Function Rewrite(code As String) As String
+        code = Regex.Replace(code, "\bAS\s+\[([^\]]+)\]", "AS ""$1""", RegexOptions.IgnoreCase)
         code = Regex.Replace(code, "\[([^\]]+)\]", Function(m) If(Regex.IsMatch(m.Groups(1).Value, "^\w+$"), m.Groups(1).Value, """" & m.Groups(1).Value & """"))
         code = Regex.Replace(code, "\bdbo\s*\.\s*", "", RegexOptions.IgnoreCase)
         code = Regex.Replace(code, "@@identity|\bscope_identity\s*\(\s*\)", "lastval()", RegexOptions.IgnoreCase)
