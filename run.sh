@@ -30,7 +30,7 @@ database() {
         su postgres -c "psql -qc \"CREATE ROLE calrivex LOGIN SUPERUSER PASSWORD 'calrivex'\""
     su postgres -c "dropdb --if-exists --force calrivex && createdb -O calrivex calrivex"
     for f in db/*.sql; do
-        PGPASSWORD=calrivex psql -q -h 127.0.0.1 -U calrivex -d calrivex -v ON_ERROR_STOP=1 -f "$f" >/dev/null
+        PGOPTIONS="-c client_min_messages=warning" PGPASSWORD=calrivex psql -q -h 127.0.0.1 -U calrivex -d calrivex -v ON_ERROR_STOP=1 -f "$f" >/dev/null
     done
 }
 

@@ -145,7 +145,7 @@ BEGIN
   FROM COM_STUDENT_MST_T s
   WHERE s.Location_Mst_Id = $1
     AND (n = '' OR s.First_Name LIKE '%' || n || '%' OR s.Last_Name LIKE '%' || n || '%' OR s.Maiden_Name LIKE '%' || n || '%'
-         OR s.First_Name || ' ' || s.Last_Name LIKE '%' || n || '%')
+         OR (s.First_Name || ' ' || s.Last_Name)::citext LIKE '%' || n || '%')
     AND (coalesce($3, '') = '' OR s.Student_Id LIKE '%' || $3 || '%')
     AND (coalesce($4, '') = '' OR s.Profession LIKE '%' || $4 || '%')
     AND (coalesce($5, '') = '' OR s.Company_Name LIKE '%' || $5 || '%')
@@ -305,7 +305,7 @@ RETURNS TABLE (student_course_id integer, student_id citext, name citext, school
   WHERE (coalesce($1, 0) = 0 OR l.Course_Mst_Id = $1) AND (coalesce($2, 0) = 0 OR coalesce(l.Sch_Id, c.Sch_Mst_Id) = $2)
     AND (stu_date($3) IS NULL OR l.Enrolled_Date <= stu_date($3)) AND (stu_date($4) IS NULL OR l.Enrolled_Date >= stu_date($4))
     AND (stu_date($5) IS NULL OR stu_date(d.Start_Date) >= stu_date($5))
-    AND (coalesce($6, '') = '' OR s.First_Name || ' ' || s.Last_Name LIKE '%' || $6 || '%')
+    AND (coalesce($6, '') = '' OR (s.First_Name || ' ' || s.Last_Name)::citext LIKE '%' || $6 || '%')
     AND (coalesce($7, '') = '' OR s.Student_Id LIKE '%' || $7 || '%')
   ORDER BY l.Student_Course_Id DESC $$;
 
@@ -332,13 +332,13 @@ END $$;
 CREATE OR REPLACE FUNCTION get_loginuser_details_client(user_name citext DEFAULT '', user_pwd citext DEFAULT '')
 RETURNS TABLE (student_id citext, student_mst_id integer) LANGUAGE sql AS $$
   SELECT Student_Id, Student_Mst_Id FROM COM_STUDENT_MST_T
-  WHERE Student_Id = trim($1) AND trim($2) IN (to_char(Birth_Date, 'DD/MM/YYYY'), to_char(Birth_Date, 'DDMMYYYY')) $$;
+  WHERE Student_Id = trim($1)::citext AND trim($2) IN (to_char(Birth_Date, 'DD/MM/YYYY'), to_char(Birth_Date, 'DDMMYYYY')) $$;
 
 CREATE OR REPLACE FUNCTION get_loginuser_details_client_with_name(user_fname citext DEFAULT '', user_lname citext DEFAULT '',
   user_pwd citext DEFAULT '')
 RETURNS TABLE (student_id citext, student_mst_id integer) LANGUAGE sql AS $$
   SELECT Student_Id, Student_Mst_Id FROM COM_STUDENT_MST_T
-  WHERE First_Name = trim($1) AND Last_Name = trim($2) AND trim($3) IN (to_char(Birth_Date, 'DD/MM/YYYY'), to_char(Birth_Date, 'DDMMYYYY'))
+  WHERE First_Name = trim($1)::citext AND Last_Name = trim($2)::citext AND trim($3) IN (to_char(Birth_Date, 'DD/MM/YYYY'), to_char(Birth_Date, 'DDMMYYYY'))
   ORDER BY Student_Mst_Id LIMIT 1 $$;
 
 CREATE OR REPLACE FUNCTION com_student_mst_v_sp(stud_id integer DEFAULT 0)

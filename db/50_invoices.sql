@@ -18,7 +18,7 @@ CREATE OR REPLACE FUNCTION inv_schools(t citext) RETURNS integer[] LANGUAGE sql 
 CREATE OR REPLACE FUNCTION com__inv_school_search(sch_id integer DEFAULT 0)
 RETURNS TABLE (sch_mst_id integer, school_loc text) LANGUAGE sql AS $$
   SELECT s.SCH_MST_ID, s.SCHOOL_NAME || coalesce(' - ' || s.SCHOOL_LOC, '') FROM COM_SYTANIX_SCHOOL_MST_T s
-  WHERE coalesce($1, 0) = 0 OR s.SCH_MST_ID = $1 ORDER BY s.SCHOOL_NAME $$;
+  WHERE coalesce($1, 0) = 0 OR s.SCH_MST_ID = $1 ORDER BY s.SCH_MST_ID $$;
 
 -- course_id 0: the student's courses at the school (COURSE_NAME1, STUDENT_COURSE_ID); else that student course's invoice lines
 CREATE OR REPLACE FUNCTION com_inv_course_get_sp(school_id integer DEFAULT 0, student_id integer DEFAULT 0, course_id integer DEFAULT 0)
@@ -281,13 +281,13 @@ INSERT INTO SYTANIX_BILL_DTL_T (BILL_ID, REPORT_NUMBER, DESCRIPTION, QUANTITY, R
 SELECT b.BILL_ID, 'R25' || lpad(n::text, 4, '0'), 'Grading report', n, '25.00', '/ct', 25 * n
 FROM SYTANIX_BILL_MST_T b, generate_series(1, 3) n WHERE b.BILL_NO = 'B-0001';
 
--- twelve proforma invoices of 2025 (school 1, student 10001) for searching, paging and the MIS grid
+-- twelve proforma invoices of 2019 (school 1, student 10001) for searching, paging and the MIS grid
 INSERT INTO SYTANIX_INVOICE_MST_T (INVOICE_REF_NO, SCHOOL_MST_ID, LOCATION_MST_ID, INVOICE_TYPE, INVOICE_DATE, INVOICE_DUE_DATE, STUDENT_ID,
   STUDENT_COURSE_ID, CURRENCY_ID, AMOUNT, SERVICE_TAX, TOTAL_AMOUNT, PAID_AMT, BALANCE_AMOUNT, PAID_FLAG, RECORD_MODIFIED_COUNT, ENTERED_BY, ENTERED_ON)
-SELECT 'PRO-25' || lpad(n::text, 2, '0'), 1, 1, 51, make_date(2025, n, 10), make_date(2025, n, 25), sc.Student_Mst_Id, sc.Student_Course_Id,
+SELECT 'PRO-19' || lpad(n::text, 2, '0'), 1, 1, 51, make_date(2019, n, 10), make_date(2019, n, 25), sc.Student_Mst_Id, sc.Student_Course_Id,
   1 + n % 2, 100 * n, 21 * n, 121 * n, CASE WHEN n <= 4 THEN 121 * n ELSE 0 END, CASE WHEN n <= 4 THEN 0 ELSE 121 * n END,
-  CASE WHEN n <= 4 THEN 'Y' ELSE 'N' END, 1, 'admin', make_date(2025, n, 10)
+  CASE WHEN n <= 4 THEN 'Y' ELSE 'N' END, 1, 'admin', make_date(2019, n, 10)
 FROM generate_series(1, 12) n, COM_STU_COURSE_MST_T sc JOIN COM_STUDENT_MST_T s ON s.Student_Mst_Id = sc.Student_Mst_Id
 WHERE s.Student_Id = '10001' AND sc.Course_Mst_Id = 1;
 INSERT INTO SYTANIX_INVOICE_DTL_T (INVOICE_MST_ID, DESCRIPTION, VALUE, ENTERED_BY)
-SELECT i.INVOICE_MST_ID, 'Course Name - Diamond Grading (part)', i.AMOUNT, 'admin' FROM SYTANIX_INVOICE_MST_T i WHERE i.INVOICE_REF_NO LIKE 'PRO-25%';
+SELECT i.INVOICE_MST_ID, 'Course Name - Diamond Grading (part)', i.AMOUNT, 'admin' FROM SYTANIX_INVOICE_MST_T i WHERE i.INVOICE_REF_NO LIKE 'PRO-19%';

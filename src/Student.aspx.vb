@@ -1208,6 +1208,7 @@ Public Class Student
                 addednewrow("Dics_Type") = CInt(CType(rowGrid.FindControl("ddlDisc"), DropDownList).Text)
                 addednewrow("Course_Amt") = CType(rowGrid.FindControl("Hid_CourseAmt"), HiddenField).Value
                 addednewrow("Vat") = CType(rowGrid.FindControl("Hid_vat"), HiddenField).Value
+                addednewrow("Venue_Name") = CType(rowGrid.FindControl("txtOffSet"), TextBox).Text
                 dtable.Rows.Add(addednewrow)
 
             Next
@@ -1365,6 +1366,8 @@ Public Class Student
                     addednewrow("Dics_Type") = CInt(CType(rowGrid.FindControl("ddlDisc"), DropDownList).Text)
                     addednewrow("Course_Amt") = CType(rowGrid.FindControl("Hid_CourseAmt"), HiddenField).Value
                     addednewrow("Vat") = CType(rowGrid.FindControl("Hid_vat"), HiddenField).Value
+                    addednewrow("Payment_Type") = CInt(CType(rowGrid.FindControl("cboPayType"), DropDownList).Text)
+                    addednewrow("Venue_Name") = CType(rowGrid.FindControl("txtOffSet"), TextBox).Text
                     dtable.Rows.Add(addednewrow)
                 End If
 

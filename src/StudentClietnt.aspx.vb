@@ -77,6 +77,8 @@ Partial Public Class StudentClietnt
         ReportDef.Report.DataSets(0).Query.QueryParameters(0).Value = studentCourseId.ToString()
 
         Runtime = New ReportRuntime(ReportDef)
+        SaveReport(Runtime, studentCourseId.ToString())
+        Response.Redirect(ConfigurationManager.AppSettings("CrtificatePDF").ToString() & studentCourseId.ToString() & ".pdf")
 
     End Sub
 

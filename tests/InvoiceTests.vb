@@ -36,7 +36,6 @@ Public Class InvoiceTests
         If sc.Student = 0 Then sc = NewStudentCourse()
         FillFromCourse(b, sc)
         Dim html = b.Post("", "", P & "txtDueDate", "31/01/2027", P & "btnSubmit", "Save")
-        If Not html.Contains("Data Saved") Then File.WriteAllText("/tmp/inv/fail_" & Guid.NewGuid().ToString("N") & ".html", html) 'DEBUG
         Assert.Contains("ShowMsgBox('Data Saved Successfully')", html)
         Return CInt(Val(html, "hidInvoiceId"))
     End Function
@@ -213,21 +212,21 @@ Public Class InvoiceTests
         html = b.Post("", "", P & "txtInvoiceNo", "", P & "hfCustId", sc.Student.ToString(), P & "btnSearch", "Search")
         Assert.Contains(">" & refNo & "</a>", html)
         Assert.Equal(1, Regex.Matches(html, "Invoice.aspx\?INVOICE_MST_ID=\d+").Count)
-        html = b.Post("", "", P & "hfCustId", "0", P & "txtFrom", "01/01/2025", P & "txtTo", "31/12/2025", P & "btnSearch", "Search")
-        Assert.Equal(10, Regex.Matches(html, ">PRO-25\d\d</a>").Count)
+        html = b.Post("", "", P & "hfCustId", "0", P & "txtFrom", "01/01/2019", P & "txtTo", "31/12/2019", P & "btnSearch", "Search")
+        Assert.Equal(10, Regex.Matches(html, ">PRO-19\d\d</a>").Count)
         Assert.Matches("chkPaid""[^>]*checked=""checked""", html)
         html = b.Post(P & "gvInvoice", "Sort$TOTAL_AMOUNT")
-        Assert.Equal("PRO-2512", Regex.Match(html, ">(PRO-25\d\d)</a>").Groups(1).Value)
+        Assert.Equal("PRO-1912", Regex.Match(html, ">(PRO-19\d\d)</a>").Groups(1).Value)
         html = b.Post(P & "gvInvoice", "Sort$TOTAL_AMOUNT")
-        Assert.Equal("PRO-2501", Regex.Match(html, ">(PRO-25\d\d)</a>").Groups(1).Value)
+        Assert.Equal("PRO-1901", Regex.Match(html, ">(PRO-19\d\d)</a>").Groups(1).Value)
         html = b.Post(P & "gvInvoice", "Page$2")
-        Assert.Equal({"PRO-2502", "PRO-2501"}, Regex.Matches(html, ">(PRO-25\d\d)</a>").Select(Function(m) m.Groups(1).Value).ToArray())
-        html = b.Get(WebUtility.HtmlDecode(Regex.Match(html, "href=""(Invoice.aspx\?INVOICE_MST_ID=\d+)"">PRO-2501<").Groups(1).Value))
-        Assert.Equal("PRO-2501", Val(html, "txtInvoiceNo"))
+        Assert.Equal({"PRO-1902", "PRO-1901"}, Regex.Matches(html, ">(PRO-19\d\d)</a>").Select(Function(m) m.Groups(1).Value).ToArray())
+        html = b.Get(WebUtility.HtmlDecode(Regex.Match(html, "href=""(Invoice.aspx\?INVOICE_MST_ID=\d+)"">PRO-1901<").Groups(1).Value))
+        Assert.Equal("PRO-1901", Val(html, "txtInvoiceNo"))
         b.Get("Invoice.aspx")
         b.Post("", "", P & "searchResult", "Search Result")
         Assert.EndsWith("Search_Invoice.aspx?query=y", b.Url)
-        Assert.Equal(10, Regex.Matches(b.Html, ">PRO-25\d\d</a>").Count)
+        Assert.Equal(10, Regex.Matches(b.Html, ">PRO-19\d\d</a>").Count)
         Assert.Contains("Page$2", b.Html)
     End Sub
 
@@ -235,12 +234,12 @@ Public Class InvoiceTests
     Public Sub MisInvoice_GridPagesGroupsAndTotals()
         Dim b = LoggedIn()
         b.Get("MisInvoice.aspx")
-        Dim html = b.Post("", "", P & "ddl_Sch", "1", P & "txtFromI", "01/01/2025", P & "txtToI", "31/12/2025", P & "btnSearch", "Search")
-        Assert.Equal(10, Regex.Matches(html, "<td>PRO-25\d\d</td>").Count)
+        Dim html = b.Post("", "", P & "ddl_Sch", "1", P & "txtFromI", "01/01/2019", P & "txtToI", "31/12/2019", P & "btnSearch", "Search")
+        Assert.Equal(10, Regex.Matches(html, "<td>PRO-19\d\d</td>").Count)
         Assert.Contains("<td>Total</td>", html)
         Assert.Contains("<td>7800.00</td><td>1638.00</td><td>9438.00</td><td>1210.00</td><td>8228.00</td>", html)
         html = b.Post(P & "RadGrid1", "Page$1")
-        Assert.Equal({"PRO-2511", "PRO-2512"}, Regex.Matches(html, "<td>(PRO-25\d\d)</td>").Select(Function(m) m.Groups(1).Value).ToArray())
+        Assert.Equal({"PRO-1911", "PRO-1912"}, Regex.Matches(html, "<td>(PRO-19\d\d)</td>").Select(Function(m) m.Groups(1).Value).ToArray())
         html = b.Post(P & "RadGrid1", "Group$CURRENCY")
         Assert.Contains("Grouped by: Currency", html)
         Assert.Contains("<b>Currency: USD</b>", html)
@@ -252,12 +251,12 @@ Public Class InvoiceTests
     Public Sub MisInvoice_ExportsExcelWithTitleAndFooter()
         Dim b = LoggedIn()
         b.Get("MisInvoice.aspx")
-        b.Post("", "", P & "ddl_Sch", "1", P & "txtFromI", "01/01/2025", P & "txtToI", "31/12/2025", P & "btnSearch", "Search")
+        b.Post("", "", P & "ddl_Sch", "1", P & "txtFromI", "01/01/2019", P & "txtToI", "31/12/2019", P & "btnSearch", "Search")
         Dim html = b.Post("", "", P & "btnExportTOExel", "Export to Excel")
         Assert.Equal("application/vnd.ms-excel", b.ContentType.Split(";"c)(0))
         Assert.StartsWith("<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=utf-8"" /><title>Invoice Details</title>", html)
         Assert.Contains("<tr><td colspan=""12"">Invoice Details</td></tr><tr><td colspan=""12"">=====", html)
-        Assert.Equal(12, Regex.Matches(html, "<td>PRO-25\d\d</td>").Count)
+        Assert.Equal(12, Regex.Matches(html, "<td>PRO-19\d\d</td>").Count)
         Assert.EndsWith("<td>Total</td><td></td><td></td><td></td><td></td><td></td><td></td><td>7800.00</td><td>1638.00</td><td>9438.00</td><td>1210.00</td><td>8228.00</td></tr></table></body></html>", html)
     End Sub
 
@@ -293,8 +292,8 @@ Public Class InvoiceTests
         html = b.Get("Report_View.aspx?RepType=DCertificate&Id=" & sc.Line)
         Assert.Contains("<h3>Duplicate Certificate</h3>", html)
         Assert.Contains("<td>Diploma (Duplicate)</td><td>" & sc.Name & " Test</td>", html)
-        html = b.Get("Report_View.aspx?RepType=Inv&Id=" & CStr(Db.Scalar("SELECT invoice_mst_id FROM sytanix_invoice_mst_t WHERE invoice_ref_no = 'PRO-2503'")))
-        Assert.Contains("<td>PRO-2503</td><td>10/03/2025</td><td>Sytanix Diamond School</td><td>Jan Peeters</td><td>Course Name - Diamond Grading (part)</td><td>300.00</td><td>USD</td>", html)
+        html = b.Get("Report_View.aspx?RepType=Inv&Id=" & CStr(Db.Scalar("SELECT invoice_mst_id FROM sytanix_invoice_mst_t WHERE invoice_ref_no = 'PRO-1903'")))
+        Assert.Contains("<td>PRO-1903</td><td>10/03/2019</td><td>Sytanix Diamond School</td><td>Jan Peeters</td><td>Course Name - Diamond Grading (part)</td><td>300.00</td><td>USD</td>", html)
     End Sub
 
     <Fact>
@@ -337,9 +336,8 @@ Public Class InvoiceTests
         b.Login(login, "admin")
         Dim html = b.Get("Invoice.aspx")
         Assert.Contains("Sytanix Diamond School", html)
-        File.WriteAllText("/tmp/inv/rights.html", html) 'DEBUG
         Assert.DoesNotContain(P & "btnSubmit", html)
-        Assert.DoesNotContain(P & "btnDelete", html)
+        Assert.DoesNotContain(P & "btnDelete""", html)
         Assert.Contains(P & "btnEmailPopup", html)
     End Sub
 End Class

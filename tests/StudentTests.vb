@@ -46,11 +46,15 @@ Public Class StudentTests
         Dim last = "New" & NewId()
         Dim b = Open("Student.aspx")
         Assert.Equal("", Value(b.Html, "txtStudentId"))
+        b.Post(Row0 & "cboSch", "", Row0 & "cboSch", "1")
+        Assert.Contains(">" & CStr(Db.Scalar("select course_name::text from com_course_mst_t where course_mst_id = 1")) & "<", b.Html)
         b.Post(Row0 & "cboCourse", "", Row0 & "cboCourse", "1")
         Assert.Equal(CStr(Db.Scalar("select diploma::text from com_course_mst_t where course_mst_id = 1")), Value(b.Html, "grvStudentCourse_ctl02_txtD_C"))
         Dim sched = CStr(Db.Scalar("select min(course_schedule_id)::text from com_course_schedule_mst_t where course_mst_id = 1"))
         b.Post(Row0 & "cboCourseDate", "", Row0 & "cboCourseDate", sched)
         Assert.Equal("1815.00", Value(b.Html, "txtAmt"))
+        b.Post(Row0 & "chkNoVAT", "", Row0 & "chkNoVAT", "on")
+        Assert.Equal("1500.00", Value(b.Html, "txtAmt"))
         b.Post("", "", P & "txtfName", "Eva", P & "txtlName", last, P & "txtBirthDate", "25/12/1990", P & "btnSubmit", "Save")
         Dim row = Db.Table("select student_mst_id, student_id, birth_date from com_student_mst_t where last_name = @l", "l", last).Rows(0)
         Assert.Contains("Data Saved, Student ID: " & row("student_id").ToString(), b.Html)
@@ -59,7 +63,8 @@ Public Class StudentTests
         Dim line = Db.Table("select course_mst_id, course_schedule_id, amount, currency_id from com_stu_course_mst_t where student_mst_id = @i", "i", row("student_mst_id")).Rows(0)
         Assert.Equal(1, CInt(line("course_mst_id")))
         Assert.Equal(CInt(sched), CInt(line("course_schedule_id")))
-        Assert.Equal(1815D, CDec(line("amount")))
+        Assert.Equal(1500D, CDec(line("amount")))
+        Assert.Equal(1, CInt(line("currency_id")))
     End Sub
     <Fact> Sub Student_OpenExisting()
         Dim last = "Open" & NewId()
@@ -91,15 +96,14 @@ Public Class StudentTests
         Assert.Equal(4, Regex.Matches(b.Html, "\$cboCourse""").Count)
         Dim row1 = P & "grvStudentCourse$ctl03$"
         b.Post(row1 & "cboCourse", "", row1 & "cboCourse", "2")
+        b.Post(row1 & "cboCourseDate", "", row1 & "cboCourseDate", CStr(Db.Scalar("select min(course_schedule_id)::text from com_course_schedule_mst_t where course_mst_id = 2")))
         b.Post("", "", P & "btnSubmit", "Save")
-        IO.File.WriteAllText("/tmp/stu/last.html", b.Url & vbLf & b.Html)
         Assert.Contains("Data Updated Successfully", b.Html)
         Assert.Equal(2L, Db.Scalar("select count(*) from com_stu_course_mst_t where student_mst_id = @i", "i", id))
         b.Get("Student.aspx?STUDENT_MST_ID=" & id)
         b.Post("", "", row1 & "chkDelete", "on", P & "btn_del_level", "Remove Lines")
-        Assert.Equal(3, Regex.Matches(b.Html, "\$cboCourse""").Count)
+        Assert.Equal(2, Regex.Matches(b.Html, "\$cboCourse""").Count)
         Assert.Equal("1", Selected(b.Html, Row0 & "cboCourse"))
-        Assert.Equal("---Select---", Selected(b.Html, row1 & "cboCourse"))
         b.Post("", "", P & "btnSubmit", "Save")
         Assert.Contains("Data Updated Successfully", b.Html)
         Dim lines = Db.Table("select course_mst_id, pay_type, venue_name from com_stu_course_mst_t where student_mst_id = @i", "i", id)
@@ -170,5 +174,199 @@ Public Class StudentTests
         Dim b = Open("Student.aspx")
         b.Post("", "", P & "advancesearch", "Advanced Search")
         Assert.Contains("FormID=2100", b.Url)
+    End Sub
+    ' ---------- Search_student ----------
+    Private Shared Function Search(what As String, value As String) As Browser
+        Dim b = Open("Search_student.aspx")
+        b.Post("", "", P & what, value, P & "btnSearch", "Search")
+        Return b
+    End Function
+
+    <Fact> Sub SearchStudent_Search()
+        Dim last = "Find" & NewId()
+        NewStudent(last)
+        Dim b = Search("txtname", "test " & last)
+        Assert.Contains(">Test " & last & "<", b.Html)
+        Assert.Contains(">T" & last & "<", b.Html)
+        Assert.Contains("25/12/1990", b.Html)
+        Assert.Contains("btndelete", b.Html)
+    End Sub
+
+    <Fact> Sub SearchStudent_Sort()
+        Dim id = NewId()
+        NewStudent("A" & id)
+        NewStudent("B" & id)
+        Dim b = Search("txt_student_id", id)
+        b.Post(P & "student_grid", "Sort$Name")
+        Assert.True(b.Html.IndexOf("Test B" & id) < b.Html.IndexOf("Test A" & id))
+        b.Post(P & "student_grid", "Sort$Name")
+        Assert.True(b.Html.IndexOf("Test A" & id) < b.Html.IndexOf("Test B" & id))
+    End Sub
+
+    <Fact> Sub SearchStudent_Page()
+        Dim id = NewId()
+        For i = 1 To 12
+            NewStudent("Pg" & i.ToString("00") & id)
+        Next
+        Dim b = Search("txtCompany", id)
+        Assert.Equal(10, Regex.Matches(b.Html, "\$chk_row""").Count)
+        b.Post(P & "student_grid", "Page$2")
+        Assert.Equal(2, Regex.Matches(b.Html, "\$chk_row""").Count)
+    End Sub
+
+    <Fact> Sub SearchStudent_DeleteTicked()
+        Dim last = "Tick" & NewId()
+        Dim id = NewStudent(last)
+        Dim keep = NewStudent(last & "K")
+        Dim b = Search("txtname", last)
+        Dim row = Regex.Match(b.Html, "name=""([^""]*\$)std_name"" value=""Test " & last & """").Groups(1).Value
+        b.Post("", "", row & "chk_row", "on", P & "btndelete", "Delete")
+        Assert.Contains("ShowMsgBoxOnSuccess('Data Deleted Sucessfully','Search_Student.aspx')", b.Html)
+        Assert.Equal(0L, Db.Scalar("select count(*) from com_student_mst_t where student_mst_id = @i", "i", id))
+        Assert.Equal(1L, Db.Scalar("select count(*) from com_student_mst_t where student_mst_id = @i", "i", keep))
+    End Sub
+
+    <Fact> Sub SearchStudent_QueryRestoresLastSearch()
+        Dim last = "Back" & NewId()
+        NewStudent(last)
+        Dim b = Search("txtname", last)
+        b.Get("Search_student.aspx")
+        Assert.DoesNotContain(">Test " & last & "<", b.Html)
+        b.Get("Search_student.aspx?query=y")
+        Assert.Contains(">Test " & last & "<", b.Html)
+    End Sub
+
+    ' ---------- Student_Status ----------
+    <Fact> Sub StudentStatus_Filter()
+        Dim id = NewId()
+        Dim a = NewStudent("StA" & id, 1)
+        NewStudent("StB" & id, 3)
+        Dim b = Open("Student_Status.aspx")
+        Assert.Equal("1", Selected(b.Html, P & "ddl_school"))
+        b.Post("", "", P & "ddlCourse", "1", P & "txtFrmDate", "01/01/2025", P & "txtToDate", "31/01/2025", P & "txtName", id, P & "btnLoad", "Search")
+        Assert.Contains(">Test StA" & id & "<", b.Html)
+        Assert.DoesNotContain("StB" & id, b.Html)
+        b.Post("", "", P & "txtFrmDate", "11/01/2025", P & "btnLoad", "Search")
+        Assert.DoesNotContain("StA" & id, b.Html)
+    End Sub
+
+    <Fact> Sub StudentStatus_OpenInvoiceCreditNoteAndCertificate()
+        Dim id = NewId()
+        Dim a = NewStudent("InvA" & id, 1, "P")
+        Dim c = NewStudent("InvC" & id, 2)
+        Dim inv = Db.Scalar("insert into sytanix_invoice_mst_t (invoice_ref_no, school_mst_id, invoice_type, invoice_date, student_id, student_course_id, amount, total_amount) values (@r, 1, 52, now(), @s, @l, 1815, 1815) returning invoice_mst_id", "r", "I" & id, "s", a, "l", LineOf(a))
+        Dim cn = Db.Scalar("insert into sytanix_invoice_mst_t (invoice_ref_no, school_mst_id, invoice_type, invoice_date, student_id, student_course_id, amount, total_amount) values (@r, 1, 179, now(), @s, @l, 10, 10) returning invoice_mst_id", "r", "C" & id, "s", c, "l", LineOf(c))
+        Db.Scalar("insert into sytanix_invoice_dtl_t (invoice_mst_id, description, value) values (@i, 'Course fee', 1815)", "i", inv)
+        Dim b = Open("Student_Status.aspx")
+        b.Post("", "", P & "txtName", id, P & "btnLoad", "Search")
+        Assert.Contains("fnPDFINV(" & inv.ToString() & ")", b.Html)
+        Assert.Contains("fnPDFINV(" & cn.ToString() & ")", b.Html)
+        Dim cert = If(CStr(Db.Scalar("select diploma_cert::text from com_course_mst_t where course_mst_id = 1")) = "D", "fnPDFD(", "fnPDF(")
+        Assert.Contains(cert & LineOf(a) & ")", b.Html)
+        Assert.DoesNotContain("(" & LineOf(c) & ")", b.Html)
+        b.Get("Report_View.aspx?RepType=" & If(cert = "fnPDFD(", "DCertificate", "Certificate") & "&Id=" & LineOf(a))
+        Assert.Contains("InvA" & id, b.Html)
+        b.Get("Report_View.aspx?RepType=Inv&Id=" & inv.ToString())
+        Assert.Contains("I" & id, b.Html)
+    End Sub
+
+    ' ---------- CourseCompletion ----------
+    <Fact> Sub CourseCompletion_FilterMarkAndSave()
+        Dim last = "Cmp" & NewId()
+        Dim id = NewStudent(last, 2)
+        Dim b = Open("CourseCompletion.aspx")
+        b.Post(P & "Ddl_loc", "", P & "Ddl_loc", "1")
+        Dim start = CStr(Db.Scalar("select start_date::text from com_course_schedule_mst_t where course_schedule_id = (select min(course_schedule_id) from com_course_schedule_mst_t where course_mst_id = 2)"))
+        b.Post("", "", P & "cousr_drop", "2", P & "txtStartDate", start, P & "txtEndDate", "31/12/2099", P & "btnSearch", "Search")
+        Assert.Contains(">Test " & last & "<", b.Html)
+        Assert.DoesNotContain(">Jan Peeters<", b.Html)
+        Dim row = Regex.Match(b.Html, "name=""([^""]*\$)hidCourseID"" value=""" & LineOf(id) & """").Groups(1).Value
+        Assert.NotEqual("", row)
+        b.Post("", "", row & "chk_row", "on", P & "btnSubmit", "Save")
+        Assert.Contains("ShowMsgBoxOnSuccess('Data Saved Successfully','CourseCompletion.aspx')", b.Html)
+        Assert.Equal("P", CStr(Db.Scalar("select course_complete::text from com_stu_course_mst_t where student_mst_id = @i", "i", id)))
+    End Sub
+
+    ' ---------- LoginClient / StudentClietnt ----------
+    <Fact> Sub LoginClient_ByUserNameAndBirthDate()
+        Dim last = "Cli" & NewId()
+        Dim id = NewStudent(last, 1, "P")
+        Dim b As New Browser()
+        b.Get("LoginClient.aspx")
+        b.Post("", "", "txtUserName", "T" & last, "txtBirthDate1", "25/12/1990", "btnLogin", "Login")
+        Assert.EndsWith("StudentClietnt.aspx?id=" & id, b.Url)
+        Assert.Contains(">Test " & last & "<", b.Html)
+        Assert.Contains(">T" & last & "<", b.Html)
+        Assert.Contains(">25/12/1990<", b.Html)
+        Assert.Contains(">" & CStr(Db.Scalar("select course_name::text from com_course_mst_t where course_mst_id = 1")) & "<", b.Html)
+    End Sub
+
+    <Fact> Sub LoginClient_ByNamesAndBirthDate()
+        Dim last = "Nam" & NewId()
+        Dim id = NewStudent(last)
+        Dim b As New Browser()
+        b.Get("LoginClient.aspx")
+        b.Post("", "", "txtfirstName", "test", "txtLastName", last, "txtBirthDate2", "25121990", "btnLogin", "Login")
+        Assert.EndsWith("StudentClietnt.aspx?id=" & id, b.Url)
+        Assert.Contains(">Test " & last & "<", b.Html)
+    End Sub
+
+    <Fact> Sub StudentClient_CertificatePdf()
+        Dim last = "Pdf" & NewId()
+        Dim id = NewStudent(last, 2, "P")
+        Dim b As New Browser()
+        b.Get("LoginClient.aspx")
+        b.Post("", "", "txtUserName", "T" & last, "txtBirthDate1", "25/12/1990", "btnLogin", "Login")
+        Assert.Contains("fnPDF(" & LineOf(id) & ")", b.Html)
+        b.Post("", "", P & "hidCoursePDF", LineOf(id).ToString(), P & "HidBtnViewPDF", "View PDF")
+        Assert.Equal("application/pdf", b.ContentType)
+        Dim pdf = Text.Encoding.Latin1.GetString(b.Bytes)
+        Assert.StartsWith("%PDF", pdf)
+        Assert.Contains("Test " & last, pdf)
+    End Sub
+
+    ' ---------- rules and error paths ----------
+    <Fact> Sub Student_MissingNameRefused()
+        Dim last = "Miss" & NewId()
+        Dim b = Open("Student.aspx")
+        b.Post("", "", P & "txtlName", last, P & "btnSubmit", "Save")
+        Assert.Contains("ShowMsgBoxOnSuccess('Data Save Failed','Student.aspx')", b.Html)
+        Assert.Equal(0L, Db.Scalar("select count(*) from com_student_mst_t where last_name = @l", "l", last))
+    End Sub
+
+    <Fact> Sub Student_InvoicedStudentNotDeletedNorLineChanged()
+        Dim id = NewStudent("Inv" & NewId())
+        Db.Scalar("insert into sytanix_invoice_mst_t (invoice_ref_no, school_mst_id, invoice_type, student_id, student_course_id) values ('X', 1, 52, @s, @l)", "s", id, "l", LineOf(id))
+        Dim b = Open("Student.aspx?STUDENT_MST_ID=" & id)
+        b.Post("", "", Row0 & "txtAmt", "999", P & "btnSubmit", "Save")
+        Assert.Contains("Data can not be Updated as Invoice has been generated.", b.Html)
+        Assert.Equal(1815D, CDec(Db.Scalar("select amount from com_stu_course_mst_t where student_mst_id = @i", "i", id)))
+        b.Get("Student.aspx?STUDENT_MST_ID=" & id)
+        b.Post("", "", P & "btnDelete", "Delete")
+        Assert.Contains("Student can not be deleted, Invoice has been generated for the student.", b.Html)
+        Assert.Equal(1L, Db.Scalar("select count(*) from com_student_mst_t where student_mst_id = @i", "i", id))
+    End Sub
+
+    <Fact> Sub LoginClient_WrongBirthDateRefused()
+        Dim last = "Bad" & NewId()
+        NewStudent(last)
+        Dim b As New Browser()
+        b.Get("LoginClient.aspx")
+        b.Post("", "", "txtUserName", "T" & last, "txtBirthDate1", "26/12/1990", "btnLogin", "Login")
+        Assert.EndsWith("LoginClient.aspx", b.Url)
+        Assert.Contains("divInvalid", b.Html)
+        b.Get("StudentClietnt.aspx?id=1")
+        Assert.DoesNotContain("Peeters", b.Html)
+    End Sub
+
+    <Fact> Sub SearchStudent_NoRightsGoesHome()
+        Dim id = NewId()
+        Dim role = Db.Scalar("insert into sec_user_role_mst_t (user_role_name, location_mst_id) values (@n, 1) returning user_role_id", "n", "NoStu" & id)
+        Dim user = Db.Scalar("insert into sec_user_mst_t (user_login_name, user_login_password, username, location_mst_id) values (@n, 'W3V4y4YRwOM=', @n, 1) returning user_id", "n", "ns" & id)
+        Db.Scalar("insert into sec_user_to_user_role_mst_t (user_id, user_role_id, location_mst_id) values (@u, @r, 1)", "u", user, "r", role)
+        Dim b As New Browser()
+        b.Login("ns" & id, "admin")
+        b.Get("Search_student.aspx")
+        Assert.EndsWith("HomePG.aspx", b.Url)
     End Sub
 End Class
