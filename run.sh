@@ -46,8 +46,13 @@ start() {
         started smtp$port || { nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:$port -c aiosmtpd.handlers.Mailbox "$RUN/mail" \
             >"$RUN/smtp$port.log" 2>&1 & echo $! >"$RUN/smtp$port.pid"; }
     done
-    started fastcgi || { (cd src && MONO_IOMAP=all PATH="$ROOT/host:$PATH" nohup fastcgi-mono-server4 \
-        /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 >"$RUN/fastcgi.log" 2>&1 & echo $! >"$RUN/fastcgi.pid"); }
+    if ! started fastcgi; then
+        cd src
+        MONO_IOMAP=all PATH="$ROOT/host:$PATH" nohup fastcgi-mono-server4 /applications=/:"$ROOT/src" \
+            /socket=tcp:127.0.0.1:9000 >"$RUN/fastcgi.log" 2>&1 &
+        echo $! >"$RUN/fastcgi.pid"
+        cd "$ROOT"
+    fi
     started nginx || nginx -p "$RUN" -c "$ROOT/host/nginx.conf"
     for i in $(seq 1 90); do
         curl -s -o /dev/null -m 60 "$URL" && break
@@ -59,7 +64,10 @@ start() {
 stop() {
     [ -f "$RUN/nginx.pid" ] && nginx -p "$RUN" -c "$ROOT/host/nginx.conf" -s stop 2>/dev/null || true
     for n in fastcgi tds smtp25 smtp587; do
-        if started $n; then kill "$(cat "$RUN/$n.pid")"; fi
+        if started $n; then
+            kill "$(cat "$RUN/$n.pid")"
+            for i in $(seq 1 20); do started $n || break; sleep 0.5; done
+        fi
         rm -f "$RUN/$n.pid"
     done
 }

@@ -5,41 +5,8 @@ Imports Xunit
 Public Class MasterTests
     Const P As String = "ctl00$ContentPlaceHolder1$"
 
-    Private Shared Function NewId() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    Private Shared Function Open(page As String) As Browser
-        Dim b As New Browser()
-        b.Login()
-        b.Get(page)
-        Return b
-    End Function
-
-    ' Event target of the grid link whose text is the given text.
-    Private Shared Function LinkOf(html As String, text As String) As String
-        Return Regex.Match(html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">" & Regex.Escape(text) & "<").Groups(1).Value
-    End Function
-
-    ' Value of the input whose id ends with the given id.
-    Private Shared Function Value(html As String, id As String) As String
-        Dim tag = Regex.Match(html, "<input[^>]*id=""([^""]*_)?" & id & """[^>]*>").Value
-        Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     Private Shared Function Checked(html As String, id As String) As Boolean
         Return Regex.Match(html, "<input[^>]*id=""([^""]*_)?" & id & """[^>]*>").Value.Contains("checked")
-    End Function
-
-    ' Grid row prefix ("...$gvX$ctl03$") of the row holding the given cell text.
-    Private Shared Function RowOf(html As String, grid As String, text As String) As String
-        Dim table = html.Substring(Math.Max(0, html.IndexOf("id=""ctl00_ContentPlaceHolder1_" & grid & """")))
-        For Each row As Match In Regex.Matches(table, "<tr\b.*?</tr>", RegexOptions.Singleline)
-            If row.Value.Contains(">" & text & "<") OrElse row.Value.Contains("value=""" & text & """") Then
-                Return Regex.Match(row.Value, "name=""(ctl00\$ContentPlaceHolder1\$" & grid & "\$ctl\d+\$)").Groups(1).Value
-            End If
-        Next
-        Return ""
     End Function
 
     ' ---------- Currency ----------

@@ -5,17 +5,6 @@ Imports Xunit
 Public Class SecurityTests
     Const P As String = "ctl00$ContentPlaceHolder1$"
 
-    Private Shared Function NewId() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    Private Shared Function Open(page As String, Optional user As String = "admin", Optional password As String = "admin") As Browser
-        Dim b As New Browser()
-        b.Login(user, password)
-        b.Get(page)
-        Return b
-    End Function
-
     ' A user whose password is the administrator's ("admin"), in the given groups.
     Private Shared Function NewUser(name As String, status As Integer, ParamArray roles() As Integer) As Integer
         Dim id = CInt(Db.Scalar("insert into sec_user_mst_t (user_login_name, user_login_password, username, user_status_type_id, location_mst_id) " &
@@ -44,11 +33,6 @@ Public Class SecurityTests
 
     Private Shared Function Ticked(html As String, text As String) As Boolean
         Return Regex.Match(html, "<input([^>]*)/></td><td>" & Regex.Escape(text) & "</td>").Groups(1).Value.Contains("checked")
-    End Function
-
-    Private Shared Function Value(html As String, id As String) As String
-        Dim tag = Regex.Match(html, "<input[^>]*id=""ctl00_ContentPlaceHolder1_" & id & """[^>]*>").Value
-        Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
     End Function
 
     Private Shared Function Shows(html As String, button As String) As Boolean

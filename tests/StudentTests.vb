@@ -6,22 +6,6 @@ Public Class StudentTests
     Const P As String = "ctl00$ContentPlaceHolder1$"
     Const Row0 As String = P & "grvStudentCourse$ctl02$"
 
-    Private Shared Function NewId() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    Private Shared Function Open(page As String) As Browser
-        Dim b As New Browser()
-        b.Login()
-        b.Get(page)
-        Return b
-    End Function
-
-    Private Shared Function Value(html As String, id As String) As String
-        Dim tag = Regex.Match(html, "<input[^>]*id=""([^""]*_)?" & id & """[^>]*>").Value
-        Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     Private Shared Function Selected(html As String, name As String) As String
         Dim sel = Regex.Match(html, "<select[^>]*name=""" & Regex.Escape(name) & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
         Return Regex.Match(sel, "<option selected=""selected"" value=""([^""]*)""").Groups(1).Value
