@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Change_Password.aspx.vb" Inherits="CALRIVEX.Change_Password" MasterPageFile="~/sytanix_admin.master" Title="Change Password" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     var f = ['txtUName', 'txtOld', 'txtNew'];
@@ -8,6 +8,8 @@ function ValidForm() {
     return true;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table>
 <tr><td>User Name</td><td><asp:TextBox ID="txtUName" runat="server" /></td></tr>

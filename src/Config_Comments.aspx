@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Config_Comments.aspx.vb" Inherits="CALRIVEX.Config_Comments" MasterPageFile="~/sytanix_admin.master" Title="Comments" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'ddlComments').value == '-1') { cntrl = pref_id + 'ddlComments'; ShowMsgBox('Select Comment Type'); return false; }
@@ -7,6 +7,8 @@ function ValidForm() {
     return true;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table>
 <tr><td>Comment Type</td><td><asp:DropDownList ID="ddlComments" runat="server" AutoPostBack="true" /></td></tr>

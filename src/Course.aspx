@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Course.aspx.vb" Inherits="CALRIVEX.Course" MasterPageFile="~/sytanix_admin.master" Title="Course" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'ddl_Sch').selectedIndex < 1) { cntrl = pref_id + 'ddl_Sch'; ShowMsgBox('Select School'); return false; }
@@ -8,6 +8,8 @@ function ValidForm() {
 }
 function addEventToControls() { }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdateProgress ID="UpdateProgress1" runat="server" AssociatedUpdatePanelID="UpdatePanel1"><ProgressTemplate>Loading...</ProgressTemplate></asp:UpdateProgress>
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 <table>

@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Course_schedule.aspx.vb" Inherits="CALRIVEX.Course_schedule" MasterPageFile="~/sytanix_admin.master" Title="Course Schedule" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'ddl_sch').selectedIndex < 1) { cntrl = pref_id + 'ddl_sch'; ShowMsgBox('Select School'); return false; }
@@ -13,6 +13,8 @@ function DeleteSchedule() {
 }
 function addEventToControls() { }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdateProgress ID="UpdateProgress1" runat="server" AssociatedUpdatePanelID="UpdatePanel1"><ProgressTemplate>Loading...</ProgressTemplate></asp:UpdateProgress>
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 <asp:Button ID="searchResult" runat="server" Text="Search Result" CausesValidation="false" />

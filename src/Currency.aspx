@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Currency.aspx.vb" Inherits="CALRIVEX.Currency" MasterPageFile="~/sytanix_admin.master" Title="Currency" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'txtCurrency').value.replace(/\s/g, '') == '') { cntrl = pref_id + 'txtCurrency'; ShowMsgBox('Enter Currency'); return false; }
@@ -7,6 +7,8 @@ function ValidForm() {
 }
 function addEventToControls() { var t = document.getElementById(pref_id + 'txtUnit'); if (t) t.focus(); }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table>
 <tr><td>Currency</td><td><asp:TextBox ID="txtCurrency" runat="server" MaxLength="50" /></td></tr>

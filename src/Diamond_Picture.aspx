@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Diamond_Picture.aspx.vb" Inherits="CALRIVEX.Diamond_Picture" MasterPageFile="~/sytanix_admin.master" Title="Diamond Picture" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ss(path) {
     document.getElementById('preview').innerHTML = "<embed src='" + path + "' type='application/x-shockwave-flash' width='160' height='120'></embed><br />" + path.substring(path.lastIndexOf('/') + 1);
@@ -9,6 +9,8 @@ function ValidForm() {
     return true;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:HiddenField ID="hidcode" runat="server" />
 <asp:HiddenField ID="hidShapeCode" runat="server" />

@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Invoice.aspx.vb" Inherits="CALRIVEX.Invoice" MasterPageFile="~/sytanix_admin.master" Title="Invoice" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function g(id) { return document.getElementById(pref_id + id); }
 function num(v) { v = parseFloat(v); return isNaN(v) ? 0 : v; }
@@ -31,6 +31,8 @@ function showHistory() {
     g('divHistory').innerHTML = h + '</table>'; g('sp1').innerHTML = r.length ? r[0].cnt : 0; g('divHistoryMain').style.display = '';
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:Button ID="searchResult" runat="server" Text="Search Result" />
 <asp:Button ID="normalSearch" runat="server" Text="Search" OnClientClick="location.href='Search_Invoice.aspx';return false;" />

@@ -1,9 +1,11 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="MisInvoice.aspx.vb" Inherits="CALRIVEX.MisInvoice" MasterPageFile="~/sytanix_admin.master" Title="MIS Invoice" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
-<telerik:RadScriptBlock ID="RadScriptBlock1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function addEventToControls() { var d = document.getElementById(pref_id + 'ddl_Sch'); if (d) d.focus(); }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<telerik:RadScriptBlock ID="RadScriptBlock1" runat="server">
 </telerik:RadScriptBlock>
 <table>
 <tr><td>School</td><td><asp:DropDownList ID="ddl_Sch" runat="server" /></td><td>Venue</td><td><asp:TextBox ID="txtVenue" runat="server" /></td></tr>

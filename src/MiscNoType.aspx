@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="MiscNoType.aspx.vb" Inherits="CALRIVEX.MiscNoType" MasterPageFile="~/sytanix_admin.master" Title="Misc. No. Type" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'TextBox1').value.replace(/\s/g, '') == '') { cntrl = pref_id + 'TextBox1'; ShowMsgBox('Enter Misc. No. Type'); return false; }
@@ -7,6 +7,8 @@ function ValidForm() {
 }
 function closeMessage() { var p = document.getElementById(pref_id + 'ModalPanel'); if (p) p.style.display = 'none'; }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:HiddenField ID="hid_micy_type_id" runat="server" />
 <asp:HiddenField ID="hidmiscid" runat="server" Value="0" />

@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Parameter.aspx.vb" Inherits="CALRIVEX.Parameter" MasterPageFile="~/sytanix_admin.master" Title="Parameter" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function hid_div() { var p = document.getElementById(pref_id + 'Panel1'); if (p) p.style.display = sho_hid ? 'block' : 'none'; }
 function closeMessage() { }
@@ -8,6 +8,8 @@ function DeleteRows() {
     return false;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up_pararmeter" runat="server"><ContentTemplate>
 <asp:HiddenField ID="hid_ddl_select" runat="server" />
 <asp:HiddenField ID="hid_global" runat="server" />

@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="SYTANIX_School.aspx.vb" Inherits="CALRIVEX.SYTANIX_School" MasterPageFile="~/sytanix_admin.master" Title="School" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     var f = [['txtLoc', 'Enter School Location'], ['txt_name', 'Enter School Name']];
@@ -14,6 +14,8 @@ function InvSchool(other) {
 }
 function addEventToControls() { }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <telerik:RadAjaxManager ID="RadAjaxManager1" runat="server" />
 <asp:UpdateProgress ID="UpdateProgress1" runat="server" AssociatedUpdatePanelID="UpdatePanel1"><ProgressTemplate>Loading...</ProgressTemplate></asp:UpdateProgress>
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>

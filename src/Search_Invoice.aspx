@@ -1,9 +1,11 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Search_Invoice.aspx.vb" Inherits="CALRIVEX.Search_Invoice" MasterPageFile="~/sytanix_admin.master" Title="Search Invoice" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function custSelected(s, e) { document.getElementById(pref_id + 'hfCustId').value = e.get_value(); }
 function studSelected(s, e) { document.getElementById(pref_id + 'hfStud_Id').value = e.get_value(); custSelected(s, e); }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:Button ID="advancesearch" runat="server" Text="Advance Search" />
 <table>

@@ -1,11 +1,13 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Search_Schedule.aspx.vb" Inherits="CALRIVEX.Search_Schedule" MasterPageFile="~/sytanix_admin.master" Title="Search Schedule" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function DeleteRows() {
     if (confirm('Delete the ticked schedules?')) document.getElementById(pref_id + 'btnHidDelete').click();
     return false;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:Button ID="advancesearch" runat="server" Text="Advance Search" CausesValidation="false" />
 <table>

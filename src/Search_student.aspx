@@ -1,9 +1,11 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Search_student.aspx.vb" Inherits="CALRIVEX.Search_student" MasterPageFile="~/sytanix_admin.master" Title="Search Student" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function addEventToControls() { }
 function ConfirmDelete() { return confirm('Delete the selected students?'); }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 <asp:Button ID="advancesearch" runat="server" Text="Advanced Search" CausesValidation="false" />
 <table>

@@ -1,9 +1,11 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="StudentClietnt.aspx.vb" Inherits="CALRIVEX.StudentClietnt" MasterPageFile="~/sytanix_admin.master" Title="My Courses" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function fnPDF(id) { document.getElementById(pref_id + 'hidCoursePDF').value = id; document.getElementById(pref_id + 'HidBtnViewPDF').click(); return false; }
 function fnPDFD(id) { window.open('Report_View.aspx?RepType=DCertificate&Id=' + id); return false; }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 <table>
 <tr><td>Student ID</td><td><asp:Label ID="lblstudent_id" runat="server" /></td></tr>

@@ -1,11 +1,13 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Student_Status.aspx.vb" Inherits="CALRIVEX.Student_Status" MasterPageFile="~/sytanix_admin.master" Title="Student Status" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function addEventToControls() { }
 function fnPDF(id) { window.open('Report_View.aspx?RepType=Certificate&Id=' + id); return false; }
 function fnPDFD(id) { window.open('Report_View.aspx?RepType=DCertificate&Id=' + id); return false; }
 function fnPDFINV(id) { window.open('Report_View.aspx?RepType=Inv&Id=' + id); return false; }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><Triggers><asp:PostBackTrigger ControlID="btn_Export" /></Triggers><ContentTemplate>
 <table>
 <tr><td>School</td><td><asp:DropDownList ID="ddl_school" runat="server" AutoPostBack="true" /></td>

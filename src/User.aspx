@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="User.aspx.vb" Inherits="CALRIVEX.User" MasterPageFile="~/sytanix_admin.master" Title="User" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function el(id) { return document.getElementById(pref_id + id); }
 function CheckFields(pwd) {
@@ -30,6 +30,8 @@ function ResetPassword() { el('txtPassword').disabled = false; el('txtPassword')
 function DeleteUser() { if (confirm('Delete this user?')) el('btnHidDelete').click(); return false; }
 addEventToControls();
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table width="100%"><tr>
 <td valign="top" width="25%"><telerik:RadTreeView ID="RadTreeView1" runat="server" /></td>

@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="UserGroup_Rights.aspx.vb" Inherits="CALRIVEX.UserGroup_Rights" MasterPageFile="~/sytanix_admin.master" Title="User Group Rights" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function selAllRow(r) { for (var i = 1; i < arguments.length; i++) arguments[i].checked = r.checked; }
 function selAllCol(c) { for (var i = 1; i < arguments.length; i++) arguments[i].checked = c.checked; }
@@ -19,6 +19,8 @@ function BuildPattern() {
     return true;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table>
 <tr><td>Module</td><td><asp:DropDownList ID="ddlModule" runat="server" /></td>

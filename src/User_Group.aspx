@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="User_Group.aspx.vb" Inherits="CALRIVEX.User_Group" MasterPageFile="~/sytanix_admin.master" Title="User Group" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function ValidForm() {
     if (document.getElementById(pref_id + 'txtGroupName').value.replace(/\s/g, '') == '') { cntrl = pref_id + 'txtGroupName'; ShowMsgBox('Enter Group Name'); return false; }
@@ -11,6 +11,8 @@ function DeleteGroup() {
 }
 function addEventToControls() { var t = document.getElementById(pref_id + 'txtDescription'); if (t) t.focus(); }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <table width="100%"><tr>
 <td valign="top" width="25%"><telerik:RadTreeView ID="RadTreeView1" runat="server" /></td>

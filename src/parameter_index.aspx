@@ -1,5 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="parameter_index.aspx.vb" Inherits="CALRIVEX.parameter_index" MasterPageFile="~/sytanix_admin.master" Title="Order" %>
-<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<asp:Content ContentPlaceHolderID="head" runat="server">
 <script type="text/javascript">
 function keep() {
     var l = document.getElementById(pref_id + 'list_old'), v = [];
@@ -19,6 +19,8 @@ function mv(how) {
     return false;
 }
 </script>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:HiddenField ID="HiddenField1" runat="server" />
 <table>
 <tr><td><asp:Label ID="lblVal" runat="server" /></td><td></td></tr>
