@@ -6,6 +6,7 @@ function ValidForm() {
     if (document.getElementById(pref_id + 'txtName').value.replace(/\s/g, '') == '') { cntrl = pref_id + 'txtName'; ShowMsgBox('Enter Name'); return false; }
     return true;
 }
+document.addEventListener('click', function (e) { var h = e.target.getAttribute && e.target.getAttribute('href'); if (h && h.indexOf("'Page$") > 0) e.stopPropagation(); }, true);
 </script>
 </asp:Content>
 <asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">

@@ -20,7 +20,7 @@ function addEventToControls() { }
 <asp:Button ID="searchResult" runat="server" Text="Search Result" CausesValidation="false" />
 <asp:Button ID="normalSearch" runat="server" Text="Search" CausesValidation="false" OnClientClick="location.href='Search_Schedule.aspx';return false;" />
 <asp:Button ID="advancesearch" runat="server" Text="Advance Search" CausesValidation="false" OnClientClick="location.href='Search_Schedule.aspx';return false;" />
-<table>
+<asp:Panel runat="server" DefaultButton="btnSubmit"><table>
 <tr><td>School</td><td><asp:DropDownList ID="ddl_sch" runat="server" AutoPostBack="true" /></td>
 <td>Course</td><td><asp:DropDownList ID="ddlCourse" runat="server" AutoPostBack="true" /></td></tr>
 <tr><td>Contact</td><td><asp:TextBox ID="txtContact" runat="server" /></td>
@@ -48,7 +48,7 @@ function addEventToControls() { }
 </Columns>
 </asp:GridView>
 <asp:Button ID="btnAdd" runat="server" Text="Add Line" CausesValidation="false" />
-<asp:Button ID="btn_del_level" runat="server" Text="Remove Lines" CausesValidation="false" />
+<asp:Button ID="btn_del_level" runat="server" Text="Remove Lines" CausesValidation="false" /></asp:Panel>
 <br />
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" />
 <asp:Button ID="btnSubmit" runat="server" Text="Save" OnClientClick="return ValidForm();" />

@@ -911,7 +911,7 @@ Public Class Invoice
             txtfooter.Text = "Regards," & vbCrLf & "Accounting Department"
         End While
 
-        ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "Div", "document.getElementById('divEMail').style.display = '';", True)
+        ScriptManager.RegisterStartupScript(Page, Page.GetType, "Div", "document.getElementById('divEMail').style.display = '';", True)
     End Sub
 
     <Ajax.AjaxMethod()>

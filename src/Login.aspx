@@ -1,7 +1,7 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Login.aspx.vb" Inherits="CALRIVEX.Login" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><title>Login</title></head>
+<head runat="server"><meta charset="utf-8" /><title>Login</title></head>
 <body>
 <form id="form1" runat="server">
 <table>

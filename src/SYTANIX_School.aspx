@@ -24,6 +24,7 @@ function addEventToControls() { }
 <telerik:RadTabStrip ID="School_tab" runat="server" MultiPageID="RadMultiPage1">
 <Tabs><telerik:RadTab Text="Details" PageViewID="Details" /><telerik:RadTab Text="Bank" PageViewID="bank" /></Tabs>
 </telerik:RadTabStrip>
+<asp:Panel runat="server" DefaultButton="btn_submit">
 <telerik:RadMultiPage ID="RadMultiPage1" runat="server">
 <telerik:RadPageView ID="Details" runat="server">
 <table>
@@ -65,6 +66,7 @@ function addEventToControls() { }
 </table>
 </telerik:RadPageView>
 </telerik:RadMultiPage>
+</asp:Panel>
 <asp:HiddenField ID="hid_sch_id" runat="server" Value="0" />
 <asp:Button ID="Btn_New" runat="server" Text="New" CausesValidation="false" OnClientClick="location.href='SYTANIX_School.aspx';return false;" />
 <asp:Button ID="btn_submit" runat="server" Text="Save" OnClientClick="return ValidForm();" />

@@ -10,13 +10,13 @@ function DeleteRows() {
 <asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
 <asp:Button ID="advancesearch" runat="server" Text="Advance Search" CausesValidation="false" />
-<table>
+<asp:Panel runat="server" DefaultButton="btnCouSearch"><table>
 <tr><td>School</td><td><asp:DropDownList ID="ddlschool" runat="server" AutoPostBack="true" /></td>
 <td>Course</td><td><asp:DropDownList ID="ddlCourse" runat="server" /></td></tr>
 <tr><td>City</td><td><asp:TextBox ID="txtCity" runat="server" /><input type="hidden" id="hidCityId" runat="server" /></td></tr>
 <tr><td>Start Date</td><td><asp:TextBox ID="txtFrDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender1" runat="server" TargetControlID="txtFrDate" /><ajaxToolkit:CalendarExtender ID="Cal_Start" runat="server" TargetControlID="txtFrDate" Format="dd/MM/yyyy" /></td>
 <td>End Date</td><td><asp:TextBox ID="txtToDate" runat="server" /><ajaxToolkit:MaskedEditExtender ID="MaskedEditExtender2" runat="server" TargetControlID="txtToDate" /><ajaxToolkit:CalendarExtender ID="cal_End" runat="server" TargetControlID="txtToDate" Format="dd/MM/yyyy" /></td></tr>
-</table>
+</table></asp:Panel>
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" />
 <asp:Button ID="btnCouSearch" runat="server" Text="Search" />
 <asp:Button ID="btnReset" runat="server" Text="Reset" CausesValidation="false" />

@@ -1,10 +1,10 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Search_School.aspx.vb" Inherits="CALRIVEX.Search_School" MasterPageFile="~/sytanix_admin.master" Title="Search School" %>
 <asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="up1" runat="server"><ContentTemplate>
-<table>
+<asp:Panel runat="server" DefaultButton="btnSearch"><table>
 <tr><td>Country</td><td><asp:DropDownList ID="cboCountry" runat="server" /></td>
 <td>School</td><td><asp:TextBox ID="txtName" runat="server" /></td></tr>
-</table>
+</table></asp:Panel>
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" OnClientClick="location.href='SYTANIX_School.aspx';return false;" />
 <asp:Button ID="btnSearch" runat="server" Text="Search" />
 <asp:Button ID="btnReset" runat="server" Text="Reset" CausesValidation="false" />

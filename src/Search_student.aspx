@@ -8,12 +8,12 @@ function ConfirmDelete() { return confirm('Delete the selected students?'); }
 <asp:Content ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
 <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate>
 <asp:Button ID="advancesearch" runat="server" Text="Advanced Search" CausesValidation="false" />
-<table>
+<asp:Panel runat="server" DefaultButton="btnSearch"><table>
 <tr><td>Student ID</td><td><asp:TextBox ID="txt_student_id" runat="server" /></td>
 <td>Name</td><td><asp:TextBox ID="txtname" runat="server" /></td></tr>
 <tr><td>Profession</td><td><asp:TextBox ID="txtprofession" runat="server" /></td>
 <td>Company</td><td><asp:TextBox ID="txtCompany" runat="server" /></td></tr>
-</table>
+</table></asp:Panel>
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" OnClientClick="location.href='Student.aspx';return false;" />
 <asp:Button ID="btnSearch" runat="server" Text="Search" />
 <asp:Button ID="btnReset" runat="server" Text="Reset" CausesValidation="false" />

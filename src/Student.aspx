@@ -29,6 +29,7 @@ function DeleteStudent() {
 <telerik:RadTab Text="Courses" PageViewID="Course" />
 </Tabs>
 </telerik:RadTabStrip>
+<asp:Panel runat="server" DefaultButton="btnSubmit">
 <telerik:RadMultiPage ID="RadMultiPage1" runat="server">
 <telerik:RadPageView ID="Details" runat="server">
 <table>
@@ -50,7 +51,7 @@ function DeleteStudent() {
 <telerik:RadAsyncUpload ID="AsyncUpload1" runat="server" />
 <asp:UpdatePanel ID="UpdatePanel2" runat="server"><ContentTemplate>
 <asp:Panel ID="Panel1" runat="server" />
-<ajaxToolkit:AsyncFileUpload ID="AsyncFileUpload1" runat="server" />
+<ajaxToolkit:AsyncFileUpload ID="AsyncFileUpload1" runat="server" CssClass="hid" />
 <asp:Button ID="Button2" runat="server" Text="Show" CssClass="hid" />
 </ContentTemplate></asp:UpdatePanel></td></tr>
 <tr><td colspan="2"><asp:Label ID="lblHistory" runat="server" Text="Company History" />
@@ -119,6 +120,7 @@ function DeleteStudent() {
 <asp:Button ID="btn_del_level" runat="server" Text="Remove Lines" CausesValidation="false" />
 </telerik:RadPageView>
 </telerik:RadMultiPage>
+</asp:Panel>
 <asp:HiddenField ID="hid_studid" runat="server" />
 <asp:Button ID="btnNew" runat="server" Text="New" CausesValidation="false" />
 <asp:Button ID="btnSubmit" runat="server" Text="Save" OnClientClick="return ValidForm();" />

@@ -25,7 +25,7 @@ function fnPDFD(id) { window.open('Report_View.aspx?RepType=DCertificate&Id=' + 
 <asp:TemplateField HeaderText="Certificate"><ItemTemplate>
 <asp:HiddenField ID="hidCourse" runat="server" Value='<%# Eval("Course_Complete") %>' />
 <asp:HiddenField ID="hidStuCourseID" runat="server" Value='<%# Eval("Student_Course_Id") %>' />
-<asp:ImageButton ID="imgBtnPdf" runat="server" ImageUrl="Images/pdf.gif" AlternateText="Certificate PDF" /></ItemTemplate></asp:TemplateField>
+<asp:ImageButton ID="imgBtnPdf" runat="server" ImageUrl="~/IMAGES/pdf.gif" AlternateText="Certificate PDF" /></ItemTemplate></asp:TemplateField>
 </Columns>
 </asp:GridView>
 <asp:HiddenField ID="hidCoursePDF" runat="server" />

@@ -36,9 +36,9 @@ function fnPDFINV(id) { window.open('Report_View.aspx?RepType=Inv&Id=' + id); re
 <asp:HiddenField ID="hid_sch" runat="server" Value='<%# Eval("Sch_Id") %>' />
 <asp:HiddenField ID="hid_rec_count" runat="server" Value='<%# Eval("Record_Modified_Count") %>' /></ItemTemplate></asp:TemplateField>
 <asp:TemplateField HeaderText="Documents"><ItemTemplate>
-<asp:ImageButton ID="imgBtnCertPdf" runat="server" ImageUrl="Images/pdf.gif" AlternateText="Certificate" ToolTip="Certificate" />
-<asp:ImageButton ID="imgBtnInvPdf" runat="server" ImageUrl="Images/pdf.gif" AlternateText="Invoice" ToolTip="Invoice" />
-<asp:ImageButton ID="imgBtnInvPdfC" runat="server" ImageUrl="Images/pdf.gif" AlternateText="Credit Note" ToolTip="Credit Note" /></ItemTemplate></asp:TemplateField>
+<asp:ImageButton ID="imgBtnCertPdf" runat="server" ImageUrl="~/IMAGES/pdf.gif" AlternateText="Certificate" ToolTip="Certificate" />
+<asp:ImageButton ID="imgBtnInvPdf" runat="server" ImageUrl="~/IMAGES/pdf.gif" AlternateText="Invoice" ToolTip="Invoice" />
+<asp:ImageButton ID="imgBtnInvPdfC" runat="server" ImageUrl="~/IMAGES/pdf.gif" AlternateText="Credit Note" ToolTip="Credit Note" /></ItemTemplate></asp:TemplateField>
 </Columns>
 </asp:GridView>
 <asp:Button ID="btn_Save" runat="server" Text="Save" />

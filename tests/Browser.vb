@@ -60,7 +60,7 @@ Public Class Browser
         Next
         For Each tag As Match In Regex.Matches(Html, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim a = Attributes(tag.Groups(1).Value)
-            If a.ContainsKey("name") Then values(a("name")) = WebUtility.HtmlDecode(tag.Groups(2).Value)
+            If a.ContainsKey("name") Then values(a("name")) = WebUtility.HtmlDecode(Regex.Replace(tag.Groups(2).Value, "^\r?\n", ""))
         Next
         For Each tag As Match In Regex.Matches(Html, "<select\b([^>]*)>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim a = Attributes(tag.Groups(1).Value)

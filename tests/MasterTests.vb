@@ -343,7 +343,8 @@ Public Class MasterTests
         Dim first = CInt(order(0).Split("~"c)(0))
         Assert.Equal(0, CInt(Db.Scalar("select dept_order from com_department_mst_t where dept_mst_id = @d", "d", first)))
         Dim names = Db.Table("select dept_name::text n from com_department_mst_t where dept_mst_id = @a or dept_mst_id = @b order by dept_order", "a", first, "b", CInt(order.Last().Split("~"c)(0)))
-        Assert.True(b.Html.IndexOf(">" & CStr(names.Rows(0)("n")) & "<") < b.Html.IndexOf(">" & CStr(names.Rows(1)("n")) & "<"))
+        Dim grid = b.Html.Substring(b.Html.IndexOf("gvDept"))
+        Assert.True(grid.IndexOf(">" & CStr(names.Rows(0)("n")) & "<") < grid.IndexOf(">" & CStr(names.Rows(1)("n")) & "<"))
     End Sub
 
     ' ---------- Diamond_Picture ----------

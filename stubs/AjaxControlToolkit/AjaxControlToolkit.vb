@@ -133,7 +133,7 @@ Namespace AjaxControlToolkit
             "r.forEach(function(s){var it;try{it=JSON.parse(s)}catch(e){}if(!it||typeof it!='object')it={First:s,Second:s};" &
             "var d=document.createElement('div');d.textContent=it.First;d.style.cursor='pointer';d.onmousedown=function(){t.value=it.First;l.style.display='none';" &
             "if(o.sel&&window[o.sel])window[o.sel]({get_element:function(){return t}},{get_text:function(){return it.First},get_value:function(){return it.Second}})};l.appendChild(d)});" &
-            "l.style.left=t.offsetLeft+'px';l.style.top=(t.offsetTop+t.offsetHeight)+'px';l.style.display=r.length?'block':'none'};" &
+            "l.style.display=r.length?'block':'none'};" &
             "var p={prefixText:v,count:o.count};if(o.ctx!==null)p.contextKey=o.ctx;x.send(JSON.stringify(p))},o.delay)}})"
 
         Protected Overrides Sub OnPreRender(e As EventArgs)
