@@ -46,6 +46,12 @@ Namespace AjaxControlToolkit
         Public Property Mask As String
         Public Property MaskType As String
         Public Property UserDateFormat As String
+
+        ' Digits typed into the box are laid into the mask's 9s, with the mask's other characters between them.
+        Protected Overrides Sub OnPreRender(e As EventArgs)
+            MyBase.OnPreRender(e)
+            If Mask <> "" Then Script(String.Format("(function(t,m){{t=document.getElementById(t);if(t)t.oninput=function(){{var d=t.value.replace(/\D/g,''),r='';for(var i=0;i<m.length&&d.length;i++){{r+=m[i]=='9'?d.charAt(0):m[i];if(m[i]=='9')d=d.substr(1)}}t.value=r}}}})({0},{1});", Json.Serialize(ClientIdOf(TargetControlID)), Json.Serialize(Mask)))
+        End Sub
     End Class
 
     ' FilterType: any of Numbers, LowercaseLetters, UppercaseLetters, Custom (comma separated); ValidChars are allowed too.
