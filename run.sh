@@ -1,6 +1,7 @@
 #!/bin/bash
 # Starts, stops and tests the whole site on loopback: PostgreSQL (database from db/), the SQL Server
 # stand-in, a local SMTP sink, Mono's FastCGI server and nginx.  Usage: ./run.sh start|stop|test|build
+# start keeps an existing database (FRESH=1 ./run.sh start makes it anew); test always starts from a fresh one.
 set -e
 cd "$(dirname "$0")"
 ROOT=$PWD
@@ -28,6 +29,7 @@ database() {
     pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
     su postgres -c "psql -qtAc \"SELECT 1 FROM pg_roles WHERE rolname='calrivex'\"" | grep -q 1 ||
         su postgres -c "psql -qc \"CREATE ROLE calrivex LOGIN SUPERUSER PASSWORD 'calrivex'\""
+    if [ "$FRESH" != 1 ] && su postgres -c "psql -lqt" | cut -d'|' -f1 | grep -qw calrivex; then return; fi
     su postgres -c "dropdb --if-exists --force calrivex && createdb -O calrivex calrivex"
     for f in db/*.sql; do
         PGOPTIONS="-c client_min_messages=warning" PGPASSWORD=calrivex psql -q -h 127.0.0.1 -U calrivex -d calrivex -v ON_ERROR_STOP=1 -f "$f" >/dev/null
@@ -77,7 +79,7 @@ case "$1" in
     stop) stop ;;
     build) build ;;
     test)
-        stop; start
+        stop; FRESH=1 start
         status=0
         dotnet test tests/CALRIVEX.Tests.vbproj || status=$?
         stop
