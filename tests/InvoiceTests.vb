@@ -12,13 +12,9 @@ Public Class InvoiceTests
         Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
     End Function
 
-    Private Shared Function Uid() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     ' A student (with e-mail) enrolled in course 1 at school 1 with a 10% discount; returns (student id, course line id, name).
     Private Shared Function NewStudentCourse() As (Student As Integer, Line As Integer, Name As String)
-        Dim name = "Inv" & Uid()
+        Dim name = "Inv" & NewId()
         Dim sid = CInt(Db.Scalar("INSERT INTO com_student_mst_t (location_mst_id, first_name, last_name, email) VALUES (1, @n, 'Test', @n || '@example.com') RETURNING student_mst_id", "n", name))
         Db.Scalar("INSERT INTO sytanix_reception_mst_t (customer_mst_id, location_mst_id, email) VALUES (@s, 1, @e)", "s", sid, "e", name & "@example.com")
         Dim line = CInt(Db.Scalar("INSERT INTO com_stu_course_mst_t (student_mst_id, course_mst_id, course_schedule_id, sch_id, location_mst_id, amount, course_amt, vat_value, paid_amt, currency_id, discount, disc_type, enrolled_date) VALUES (@s, 1, 1, 1, 1, 1633.50, 1500, 21, 0, 1, 10, 1, '2025-02-01') RETURNING student_course_id", "s", sid))
@@ -279,7 +275,7 @@ Public Class InvoiceTests
     Public Sub CheckReportNo_UnknownNumber_SaysNoRecord()
         Dim b = LoggedIn()
         b.Get("Check_Report_No.aspx")
-        Dim html = b.Post("", "", P & "txtReport", "NOPE" & Uid(), P & "btnload", "Load")
+        Dim html = b.Post("", "", P & "txtReport", "NOPE" & NewId(), P & "btnload", "Load")
         Assert.Contains("ShowMsgBoxOnSuccess('No Record Found.','Check_Report_No.aspx');", html)
     End Sub
 
@@ -326,7 +322,7 @@ Public Class InvoiceTests
 
     <Fact>
     Public Sub WithoutInvoiceRights_SaveAndDeleteAreHidden()
-        Dim login = "inv" & Uid()
+        Dim login = "inv" & NewId()
         Dim role = CInt(Db.Scalar("INSERT INTO sec_user_role_mst_t (user_role_name, location_mst_id) VALUES (@n, 1) RETURNING user_role_id", "n", login))
         Db.Scalar("INSERT INTO sec_user_role_action_mst_t (user_role_id, screen_id, action_id, location_mst_id) VALUES (@r, 2500, 1, 1)", "r", role)
         Dim userId = CInt(Db.Scalar("INSERT INTO sec_user_mst_t (user_login_name, user_login_password, username, location_mst_id) SELECT @n, user_login_password, @n, 1 FROM sec_user_mst_t WHERE user_login_name = 'admin' RETURNING user_id", "n", login))

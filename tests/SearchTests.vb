@@ -10,19 +10,12 @@ Public Class SearchTests
 
     ' Students with a unique first name; last names N01.., cities Gent/Lier; returns the first name.
     Private Shared Function Students(count As Integer, Optional lastName As String = Nothing) As String
-        Dim name = "Zq" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name = "Zq" & NewId()
         For i = 1 To count
             Db.Scalar("INSERT INTO COM_STUDENT_MST_T (Location_Mst_Id, Student_Id, First_Name, Last_Name, Sex, City, Country) VALUES (1, @id, @f, @l, @s, @c, 1)",
                       "id", name.Substring(2, 6) & i, "f", name, "l", If(lastName, "N" & i.ToString("00")), "s", If(i Mod 2 = 0, "M", "F"), "c", If(i Mod 3 = 0, "Gent", "Lier"))
         Next
         Return name
-    End Function
-
-    Private Shared Function Open() As Browser
-        Dim b As New Browser()
-        b.Login()
-        b.Get("Search_utility.aspx?FormID=2100")
-        Return b
     End Function
 
     ' Index of the item with this label in a CheckBoxList of the control.
@@ -50,7 +43,7 @@ Public Class SearchTests
     ' ---------- Search_utility / Customise_Search ----------
     <Fact> Sub PickDisplayColumns()
         Dim name = Students(2)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         b.Post("", "", Item(b.Html, "chklDisplay", "Gender"), "on", P & "btnDisRight", ">")
         b.Post("", "", Item(b.Html, "chklSelDisplay", "Student City"), "on", P & "btnDisLeft", "<")
         b.Post("", "", Item(b.Html, "chklSelDisplay", "Gender"), "on", P & "btnMoveUp", "Up")
@@ -67,7 +60,7 @@ Public Class SearchTests
 
     <Fact> Sub AddAndRemoveConditions()
         Dim name = Students(3)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrStart", P & "txtCon", name.Substring(0, 9))
         AddCondition(b, "Student City", "rdStrEqualTo", P & "txtCon", "Gent")
         AddCondition(b, "Last Name", "rdStrEnd", P & "txtCon", "02")
@@ -81,7 +74,7 @@ Public Class SearchTests
 
     <Fact> Sub CombineConditions()
         Dim name = Students(3)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         AddCondition(b, "Last Name", "rdStrEqualTo", P & "txtCon", "N01")
         AddCondition(b, "Last Name", "rdStrEqualTo", P & "txtCon", "N03")
@@ -94,7 +87,7 @@ Public Class SearchTests
 
     <Fact> Sub PickSortColumns()
         Dim name = Students(4)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         b.Post("", "", Item(b.Html, "ChklSort", "Student City"), "on", P & "btnSrtRight", ">")
         b.Post("", "", Item(b.Html, "ChklSort", "Last Name"), "on", P & "btnSrtRight", ">")
@@ -108,7 +101,7 @@ Public Class SearchTests
     <Fact> Sub SaveAndRunNamedReport()
         Dim name = Students(2)
         Dim report = "Rep " & name
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         b.Post("", "", Item(b.Html, "ChklSort", "Last Name"), "on", P & "btnSrtRight", ">")
         Search(b, P & "txtReportName", report)
@@ -117,14 +110,14 @@ Public Class SearchTests
         Assert.Equal(1, saved.Rows.Count)
         Assert.Contains("'" & name & "'", CStr(saved.Rows(0)("Quary_I")))
         Assert.Contains("order by S.LAST_NAME asc", CStr(saved.Rows(0)("Quary_II")))
-        Dim c = Open()
+        Dim c = Open("Search_utility.aspx?FormID=2100")
         Assert.Contains(">" & report & "<", c.Html)
         Search(c, P & "drdReport", saved.Rows(0)("Report_Id").ToString())
         Assert.Equal({"N01", "N02"}, Rows(c.Html).Select(Function(r) r(2)))
     End Sub
 
     <Fact> Sub NewAndReset()
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", "Nobody")
         b.Post("", "", P & "btnReset", "Reset")
         Assert.EndsWith("FormID=2100", b.Url)
@@ -142,7 +135,7 @@ Public Class SearchTests
     <Fact> Sub ResultRowsLinkToTheirScreen()
         Dim name = Students(1, "O'Brien")
         Dim id = Db.Scalar("SELECT Student_Mst_Id FROM COM_STUDENT_MST_T WHERE First_Name = @f", "f", name)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "Last Name", "rdStrEqualTo", P & "txtCon", "O'Brien")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         Search(b)
@@ -154,7 +147,7 @@ Public Class SearchTests
 
     <Fact> Sub ResultGroupingAndPaging()
         Dim name = Students(13)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         Search(b)
         Assert.Equal(10, Rows(b.Html).Count)
@@ -168,7 +161,7 @@ Public Class SearchTests
 
     <Fact> Sub ResultExportToExcelAndWord()
         Dim name = Students(12)
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         Search(b)
         Dim result = b.Html
@@ -212,7 +205,7 @@ Public Class SearchTests
     <Fact> Sub DuplicateReportNameRefused()
         Dim name = Students(1)
         For i = 1 To 2
-            Dim b = Open()
+            Dim b = Open("Search_utility.aspx?FormID=2100")
             AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
             Search(b, P & "txtReportName", "Dup " & name)
         Next
@@ -222,7 +215,7 @@ Public Class SearchTests
     <Fact> Sub NumberConditionAndNoDisplayColumns()
         Dim name = Students(3)
         Dim first = CInt(Db.Scalar("SELECT min(Student_Mst_Id) FROM COM_STUDENT_MST_T WHERE First_Name = @f", "f", name))
-        Dim b = Open()
+        Dim b = Open("Search_utility.aspx?FormID=2100")
         AddCondition(b, "First Name", "rdStrEqualTo", P & "txtCon", name)
         AddCondition(b, "Student Ref", "rdNumBetween", P & "txtCon_1", (first + 1).ToString(), P & "txtCon_2", (first + 5).ToString())
         Assert.Contains(">Is Between " & (first + 1) & " And " & (first + 5) & "<", b.Html)
