@@ -243,7 +243,9 @@ RETURNS TABLE (lookupvaluename citext, lookupvalueid integer) LANGUAGE sql AS $$
 
 CREATE OR REPLACE FUNCTION sec_action_to_screen_mst_get_sp(moduleid bigint DEFAULT 0, screentype citext DEFAULT NULL)
 RETURNS TABLE (actionname citext) LANGUAGE sql AS $$
-  SELECT a.Action_Name FROM SEC_ACTION_MST_T a ORDER BY a.Action_Id $$;
+  SELECT a.Action_Name FROM SEC_ACTION_MST_T a
+  WHERE EXISTS (SELECT 1 FROM SEC_ACTION_TO_SCREEN_MST_T x WHERE x.Action_Id = a.Action_Id AND x.Screen_Id IN (SELECT sec_module_screens($1, $2)))
+  ORDER BY a.Action_Id $$;
 
 CREATE OR REPLACE FUNCTION sec_user_role_to_action_to_screen_mst_get_sp(moduleid bigint DEFAULT 0, screentype citext DEFAULT NULL, userroleid bigint DEFAULT 0)
 RETURNS TABLE (screen_id integer, screen_name citext, action_id integer, action_status citext, role_status citext) LANGUAGE sql AS $$

@@ -8,17 +8,12 @@ BEGIN
     WHERE coalesce($1, '') = '' OR c.Country_Name LIKE $1 || '%' ORDER BY c.Country_Name;
 END $$;
 
-DO $do$ BEGIN
-  IF to_regproc('com_country_code_get_sp') IS NULL THEN
-    CREATE FUNCTION com_country_code_get_sp(countryid integer DEFAULT 0)
-    RETURNS TABLE (phone_code citext, vat_prefix citext) LANGUAGE sql AS $$
-      SELECT Phone_Code, Vat_Prefix FROM COM_COUNTRY_MST_T WHERE Country_Id = $1 $$;
-  END IF;
-  IF to_regproc('stp_fetch_currency') IS NULL THEN
-    CREATE FUNCTION stp_fetch_currency() RETURNS TABLE (currency_symbol citext, currency_id integer) LANGUAGE sql AS $$
-      SELECT Currency_Symbol, Currency_Id FROM COM_CURRENCY_MST_T ORDER BY Currency_Id $$;
-  END IF;
-END $do$;
+CREATE OR REPLACE FUNCTION com_country_code_get_sp(countryid integer DEFAULT 0)
+RETURNS TABLE (phone_code citext, vat_prefix citext) LANGUAGE sql AS $$
+  SELECT Phone_Code, Vat_Prefix FROM COM_COUNTRY_MST_T WHERE Country_Id = $1 $$;
+
+CREATE OR REPLACE FUNCTION stp_fetch_currency() RETURNS TABLE (currency_symbol citext, currency_id integer) LANGUAGE sql AS $$
+  SELECT Currency_Symbol, Currency_Id FROM COM_CURRENCY_MST_T ORDER BY Currency_Id $$;
 
 -- ===== Schools =====
 CREATE OR REPLACE FUNCTION com_school_mst_search(country_id integer DEFAULT 0, name citext DEFAULT '')

@@ -12,28 +12,19 @@ CREATE OR REPLACE FUNCTION stu_date(d citext) RETURNS timestamp LANGUAGE sql IMM
 CREATE OR REPLACE FUNCTION com_student_id_get_sp(OUT i integer) LANGUAGE sql AS $$
   SELECT coalesce(max(Student_Id::text::integer), 10000) + 1 FROM COM_STUDENT_MST_T WHERE Student_Id ~ '^[0-9]{1,9}$' $$;
 
-CREATE OR REPLACE FUNCTION com_country_code_get_sp(countryid integer DEFAULT 0)
-RETURNS TABLE (phone_code citext, vat_prefix citext) LANGUAGE sql AS $$
-  SELECT Phone_Code, Vat_Prefix FROM COM_COUNTRY_MST_T WHERE Country_Id = $1 $$;
+CREATE OR REPLACE FUNCTION com_prefix_mst_get_sp(loc_id integer DEFAULT 0)
+RETURNS TABLE (lookup_value_name citext, lookup_value_id integer) LANGUAGE sql AS $$
+  SELECT Lookup_Value_Name, Lookup_Value_Id FROM COM_LOOKUP_VALUES_MST_T WHERE Lookup_Id = 3 AND Status = 'Y'
+    AND (coalesce(Location_Mst_Id, 0) IN (0, $1) OR Global_Status = 'Y') ORDER BY Lookup_Value_Order, Lookup_Value_Name $$;
 
-DO $d$ BEGIN
-  IF to_regproc('com_prefix_mst_get_sp') IS NULL THEN
-    CREATE FUNCTION com_prefix_mst_get_sp(loc_id integer DEFAULT 0)
-    RETURNS TABLE (lookup_value_name citext, lookup_value_id integer) LANGUAGE sql AS $$
-      SELECT Lookup_Value_Name, Lookup_Value_Id FROM COM_LOOKUP_VALUES_MST_T WHERE Lookup_Id = 3 AND Status = 'Y'
-        AND (coalesce(Location_Mst_Id, 0) IN (0, $1) OR Global_Status = 'Y') ORDER BY Lookup_Value_Order, Lookup_Value_Name $$;
-  END IF;
-  -- misc number types shown on a screen
-  IF to_regproc('com_mics_type_mst_get_screen_sp') IS NULL THEN
-    CREATE FUNCTION com_mics_type_mst_get_screen_sp(loc_id integer DEFAULT 0, screen_id integer DEFAULT 0)
-    RETURNS TABLE (misc_number_type_id integer, misc_number_type citext, screen_misc_no_type_status citext, screen_mics_exp_status citext,
-                   prefix citext) LANGUAGE sql AS $$
-      SELECT t.Misc_Number_Type_Id, t.Misc_Number_Type, coalesce(l.Screen_Misc_No_Type_Status, 'N'), coalesce(l.Screen_Mics_Exp_Status, 'N'),
-             coalesce(t.Prefix, 'N')
-      FROM COM_MISC_NUMBER_TYPE_MST_T t JOIN CTL_MISC_NO_TYPE_TO_SCR_MST_T l ON l.Misc_Number_Type_Id = t.Misc_Number_Type_Id
-      WHERE l.Screen_Id = $2 AND coalesce(t.Status, 'Y') = 'Y' ORDER BY t.Misc_Number_Type_Id $$;
-  END IF;
-END $d$;
+-- misc number types shown on a screen
+CREATE OR REPLACE FUNCTION com_mics_type_mst_get_screen_sp(loc_id integer DEFAULT 0, screen_id integer DEFAULT 0)
+RETURNS TABLE (misc_number_type_id integer, misc_number_type citext, screen_misc_no_type_status citext, screen_mics_exp_status citext,
+               prefix citext) LANGUAGE sql AS $$
+  SELECT t.Misc_Number_Type_Id, t.Misc_Number_Type, coalesce(l.Screen_Misc_No_Type_Status, 'N'), coalesce(l.Screen_Mics_Exp_Status, 'N'),
+         coalesce(t.Prefix, 'N')
+  FROM COM_MISC_NUMBER_TYPE_MST_T t JOIN CTL_MISC_NO_TYPE_TO_SCR_MST_T l ON l.Misc_Number_Type_Id = t.Misc_Number_Type_Id
+  WHERE l.Screen_Id = $2 AND coalesce(t.Status, 'Y') = 'Y' ORDER BY t.Misc_Number_Type_Id $$;
 
 CREATE OR REPLACE FUNCTION com_location_get_sp()
 RETURNS TABLE (location_name citext, location_mst_id integer) LANGUAGE sql AS $$
@@ -54,6 +45,42 @@ RETURNS TABLE (miscno_type integer, student_miscno_id integer, number citext, co
                expiry_date timestamp, record_modified_count integer) LANGUAGE sql AS $$
   SELECT MiscNo_Type_Id, Student_MiscNo_Id, Misc_Number, Comments, Issue_Date, Expiry_Date, coalesce(Record_Modified_Count, 0)
   FROM COM_STU_MISC_NO_DETL_MST_T WHERE Student_Mst_Id = $1 $$;
+
+-- insert (m_student_miscno_id 0) or update a misc number; a blank number stores nothing, or removes the saved one; message = its id
+CREATE OR REPLACE FUNCTION com_stu_misc_no_detl_mst_up_sp(m_student_miscno_id integer DEFAULT 0, m_student_mst_id integer DEFAULT NULL,
+  m_location_mst_id integer DEFAULT NULL, m_miscno_type_id integer DEFAULT NULL, m_misc_number citext DEFAULT NULL,
+  m_comments citext DEFAULT NULL, m_issue_date timestamp DEFAULT NULL, m_expiry_date timestamp DEFAULT NULL,
+  m_record_modified_count integer DEFAULT 0, m_entered_by citext DEFAULT NULL, m_modified_by citext DEFAULT NULL,
+  m_machine_name citext DEFAULT NULL, OUT message integer) LANGUAGE plpgsql AS $$
+DECLARE id integer := coalesce(m_student_miscno_id, 0);
+BEGIN
+  IF trim(coalesce(m_misc_number, '')) = '' THEN
+    DELETE FROM COM_STU_MISC_NO_DETL_MST_T WHERE Student_MiscNo_Id = id; message := 0; RETURN;
+  END IF;
+  IF id = 0 THEN
+    INSERT INTO COM_STU_MISC_NO_DETL_MST_T (Student_Mst_Id, MiscNo_Type_Id, Entered_By) VALUES (m_student_mst_id, m_miscno_type_id, m_entered_by)
+    RETURNING Student_MiscNo_Id INTO id;
+  END IF;
+  UPDATE COM_STU_MISC_NO_DETL_MST_T SET Location_Mst_Id = m_location_mst_id, MiscNo_Type_Id = m_miscno_type_id, Misc_Number = m_misc_number,
+    Comments = m_comments, Issue_Date = m_issue_date, Expiry_Date = m_expiry_date, Record_Modified_Count = m_record_modified_count,
+    Modified_By = m_modified_by, Modified_On = now(), Machine_Name = m_machine_name
+  WHERE Student_MiscNo_Id = id;
+  message := CASE WHEN FOUND THEN id ELSE -1 END;
+END $$;
+
+CREATE OR REPLACE FUNCTION com_stu_misc_no_detl_mst_ins_sp(m_student_miscno_id integer DEFAULT 0, m_student_mst_id integer DEFAULT NULL,
+  m_location_mst_id integer DEFAULT NULL, m_miscno_type_id integer DEFAULT NULL, m_misc_number citext DEFAULT NULL,
+  m_comments citext DEFAULT NULL, m_issue_date timestamp DEFAULT NULL, m_expiry_date timestamp DEFAULT NULL,
+  m_record_modified_count integer DEFAULT 0, m_entered_by citext DEFAULT NULL, m_modified_by citext DEFAULT NULL,
+  m_machine_name citext DEFAULT NULL, OUT message integer) LANGUAGE sql AS $$
+  SELECT com_stu_misc_no_detl_mst_up_sp(0, $2, $3, $4, $5, $6, $7, $8, $9, $10, $11, $12) $$;
+
+CREATE OR REPLACE FUNCTION com_stu_misc_no_detl_mst_t_del_sp(m_student_miscno_id integer DEFAULT 0, m_location_mst_id integer DEFAULT 0,
+  OUT message integer) LANGUAGE plpgsql AS $$
+BEGIN
+  DELETE FROM COM_STU_MISC_NO_DETL_MST_T WHERE Student_MiscNo_Id = m_student_miscno_id;
+  message := CASE WHEN FOUND THEN 1 ELSE -1 END;
+END $$;
 
 -- insert (m_student_mst_id 0) or update; message = Student_Mst_Id, -1 name missing, -2 duplicate Student ID
 CREATE OR REPLACE FUNCTION com_student_mst_ins_sp(m_student_mst_id integer DEFAULT 0, m_location_mst_id integer DEFAULT NULL,
@@ -192,7 +219,7 @@ RETURNS TABLE (sch_id integer, student_course_id integer, course_mst_id integer,
                currency_symbol citext, currency_id integer, enrolled_date text, payment_type integer, diploma citext, discount numeric,
                dics_type integer, course_amt numeric, vat numeric) LANGUAGE sql AS $$
   SELECT coalesce(l.Sch_Id, c.Sch_Mst_Id, 0), l.Student_Course_Id, l.Course_Mst_Id, coalesce(l.Course_Schedule_Id, 0), l.Venue_Name,
-         l.Course_Complete, coalesce(l.Record_Modified_Count, 0), coalesce(l.Amount, 0), coalesce(l.Paid_Amt, 0),
+         coalesce(nullif(l.Course_Complete, ''), 'N'), coalesce(l.Record_Modified_Count, 0), coalesce(l.Amount, 0), coalesce(l.Paid_Amt, 0),
          coalesce(l.Amount, 0) - coalesce(l.Paid_Amt, 0), cu.Currency_Symbol, coalesce(l.Currency_Id, 0),
          to_char(l.Enrolled_Date, 'DD/MM/YYYY'), coalesce(l.Pay_Type, 1), c.Diploma, coalesce(l.Discount, 0), coalesce(l.Disc_Type, 0),
          coalesce(l.Course_Amt, 0), coalesce(l.Vat_Value, 0)
@@ -252,6 +279,18 @@ BEGIN
   DELETE FROM COM_STU_COURSE_MST_T WHERE Student_Course_Id = ANY (l);
   message := 1;
 END $$;
+
+-- the student's course lines for the enrolment mail; Course_Complete 'Y' when passed, else 'N'
+CREATE OR REPLACE FUNCTION com_student_v_get_sp(loc integer DEFAULT 0, student_mst_id integer DEFAULT 0)
+RETURNS TABLE (student_course_id integer, course_mst_id integer, course_schedule_id integer, venue_name citext, course_complete text,
+               course_name citext, start citext, student_id citext, birth text) LANGUAGE sql AS $$
+  SELECT l.Student_Course_Id, l.Course_Mst_Id, coalesce(l.Course_Schedule_Id, 0), l.Venue_Name,
+         CASE WHEN l.Course_Complete IN ('Y', 'P') THEN 'Y' ELSE 'N' END, c.Course_Name, d.Start_Date, s.Student_Id,
+         to_char(s.Birth_Date, 'DD/MM/YYYY')
+  FROM COM_STU_COURSE_MST_T l JOIN COM_STUDENT_MST_T s ON s.Student_Mst_Id = l.Student_Mst_Id
+  JOIN COM_COURSE_MST_T c ON c.Course_Mst_Id = l.Course_Mst_Id
+  LEFT JOIN COM_COURSE_SCHEDULE_MST_T d ON d.Course_Schedule_Id = l.Course_Schedule_Id
+  WHERE l.Student_Mst_Id = $2 AND (coalesce($1, 0) = 0 OR coalesce(l.Location_Mst_Id, $1) = $1) ORDER BY l.Student_Course_Id $$;
 
 -- ===== Course completion =====
 CREATE OR REPLACE FUNCTION com_stu_schedule_cousrs_loc_get_sp(loc_id integer DEFAULT 0)

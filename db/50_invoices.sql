@@ -201,7 +201,7 @@ CREATE OR REPLACE FUNCTION sytanix_invoice_dtl_del_sp(m_invoice_dtl_id integer D
 LANGUAGE plpgsql AS $$ #variable_conflict use_variable
 BEGIN
   DELETE FROM SYTANIX_INVOICE_DTL_T d WHERE d.INVOICE_DTL_ID = m_invoice_dtl_id;
-  return_value := 1; message := 1;
+  return_value := CASE WHEN FOUND THEN 1 ELSE 0 END; message := return_value;
 END $$;
 
 CREATE OR REPLACE FUNCTION sytanix_invoice_mst_del_sp(m_invoice_mst_id integer DEFAULT NULL, INOUT message integer DEFAULT NULL, OUT return_value integer)

@@ -19,6 +19,7 @@ Partial Class Course_schedule
 
             rdoVatY.Checked = True
             ViewState("Sch_Id") = "0"
+            ViewState("Delete_level") = ""
             subLoadCombos()
             If Request("SchId") <> "" Then
                 ViewState("Sch_Id") = Request("SchId")
@@ -184,6 +185,8 @@ Partial Class Course_schedule
         ret = objCourse.InsertSchedule(getStudentCourse())
         If ret > 0 Then
             ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Saved Successfully','Course_Schedule.aspx');", True)
+        ElseIf ret = -2 Then
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('can not be deleted ,this schedule is in used.','Course_Schedule.aspx');", True)
         Else
             ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Save Failed','Course_Schedule.aspx');", True)
 
@@ -347,6 +350,14 @@ Partial Class Course_schedule
                 dt.machine_name = Session("MACHINE_NAME").ToString
                 dt_Course.Add(dt)
             End If
+        Next
+        ''' SAVED LINES TAKEN OFF WITH THE DELETE BUTTON
+        For Each id As String In ViewState("Delete_level").ToString.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim dt As New clsCourse.Course_Sch_class
+            dt.schedule_id = CInt(id)
+            dt.loc_id = Session("LocationId")
+            dt.row_status = "DELETE"
+            dt_Course.Add(dt)
         Next
 
 
@@ -594,6 +605,8 @@ Partial Class Course_schedule
                         dr.Item("H_F_DAY") = "F"
                     End If
                     dt.Rows.Add(dr)
+                ElseIf grvStudentCourse.DataKeys(row.RowIndex).Value <> "0" Then
+                    ViewState("Delete_level") = ViewState("Delete_level") + "," + grvStudentCourse.DataKeys(row.RowIndex).Value.ToString
                 End If
             Next
             If dt.Rows.Count > 0 Then

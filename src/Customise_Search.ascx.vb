@@ -1033,10 +1033,12 @@ Public Class Customise_Search
                 End If
                 ViewState("strQuery") = sbQuery.ToString
 
+                ' A saved report's query may already hold a WHERE: the new conditions then join it with AND.
+                Dim strWhere As String = If(strSel.ToUpper.Contains(" WHERE "), " AND ", " WHERE ")
                 If txtSelCon.Text.Trim = "" Then
-                    sbQuery.Append(strHQuery)
+                    If Not strHQuery = "" Then sbQuery.Append(strWhere + "(" + strHQuery.Substring(" WHERE ".Length) + ")")
                 Else
-                    sbQuery.Append(" WHERE " + strCond)
+                    sbQuery.Append(strWhere + "(" + strCond + ")")
                     txtSelCon.Text = ""
                 End If
                 Dim strSort As String = ""

@@ -221,7 +221,7 @@ Public Class Search_student
             End If
         Next
         ViewState("selected_item") = selected_items
-        subSearchStudent(ViewState("Sort_expre").ToString(), sortOrder, 0)
+        subSearchStudent(ViewState("Sort_expre").ToString(), ViewState("sortOrder").ToString(), 0)
     End Sub
 
     Public Function get_query() As String

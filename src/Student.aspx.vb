@@ -798,6 +798,7 @@ Public Class Student
             End If
 
             Dim course As Microsoft.VisualBasic.Collection = getStudentCourse()
+            If Not txtEmail.Text.Trim = "" And course.Count > 0 Then fnemail(insert_status, course)
             If (Not Session("imagename").ToString = "") And (Me.ViewState("student_id").ToString() = "0") Then
 
                 If Not Session("imagename").ToString = "" Then
@@ -1667,7 +1668,6 @@ Public Class Student
         smtpMail.UseDefaultCredentials = False
         smtpMail.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.Network
         smtpMail.Credentials = New System.Net.NetworkCredential(credUserName, credPassword)
-        smtpMail.ServicePoint.MaxIdleTime = 1
         If FlagCourseComplete = 1 Then
             smtpMail.Send(message1)
         End If

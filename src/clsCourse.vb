@@ -433,20 +433,29 @@ Public Class clsCourse
                 stdcomm = New SqlCommand
                 stdcomm.Connection = SQLHelper.igisqlconnection
                 stdcomm.Transaction = SQLHelper.Transaction
-                ' row_status picks the procedure. A DELETE row gets no CommandText and is skipped
-                ' by the Select below. Any status other than INSERT, UPDATE or DELETE reaches Case
-                ' Else with no CommandText, so execution throws and the method returns -3.
+                ' row_status picks the procedure. A DELETE row runs the schedule delete, and its
+                ' negative result (-2: students use the schedule) ends the batch at once. Any status
+                ' other than INSERT, UPDATE or DELETE reaches Case Else with no CommandText, so
+                ' execution throws and the method returns -3.
                 If CouSchedule1.row_status = "INSERT" Then
                     stdcomm.CommandText = "COM_COURSE_SCHEDULE_MST_INS_SP"
                 ElseIf CouSchedule1.row_status = "UPDATE" Then
                     stdcomm.CommandText = "COM_COURSE_SCHEDULE_MST_UP_SP"
                 ElseIf CouSchedule1.row_status = "DELETE" Then
-
+                    stdcomm.CommandText = "COM_COURSE_SCHEDULE_MST_DEL_SP"
                 End If
 
                 stdcomm.CommandType = CommandType.StoredProcedure
                 Select Case CouSchedule1.row_status
                     Case "DELETE"
+                        With stdcomm.Parameters
+                            .Add(New SqlParameter("@M_Course_Schedule_Id", SqlDbType.Int)).Value = CouSchedule1.schedule_id
+                            .Add(New SqlParameter("@M_Location_Mst_Id", SqlDbType.Int)).Value = CouSchedule1.loc_id
+                            .Add(New SqlParameter("@MESSAGE", SqlDbType.Int)).Direction = ParameterDirection.Output
+                        End With
+                        stdcomm.ExecuteNonQuery()
+                        InsertScheduleData = stdcomm.Parameters("@MESSAGE").Value
+                        If InsertScheduleData < 0 Then Return InsertScheduleData
                     Case Else
                         If Update_Stu_Course_parameter(CouSchedule1, stdcomm) = 1 Then
                             stdcomm.ExecuteNonQuery()

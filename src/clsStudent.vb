@@ -376,8 +376,8 @@ Public Class clsStudent
         Try
             BeginTransaction()
             ' The steps run in a fixed order inside one transaction: master row, then company
-            ' history, then courses. Any negative code from a step rolls back all earlier steps,
-            ' so nothing is committed when a step reports failure.
+            ' history, then courses, then misc numbers. Any negative code from a step rolls back
+            ' all earlier steps, so nothing is committed when a step reports failure.
             std_id = Insert_Std(colStd)
 
             If std_id <= 0 Then
@@ -399,9 +399,14 @@ Public Class clsStudent
                 RollbackTransaction()
                 Return Result
             End If
+            Result = Insert_Student_Misc_type(colStudentMisc, std_id)
+            If Result < 0 Then
+                RollbackTransaction()
+                Return Result
+            End If
 
 
-            ' Commit happens only after all three steps return a code that is not negative. A zero
+            ' Commit happens only after all four steps return a code that is not negative. A zero
             ' from the course step, as with an empty course collection, counts as success.
             SQLHelper.CommitTransaction()
 

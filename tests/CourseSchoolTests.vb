@@ -122,6 +122,22 @@ Public Class CourseSchoolTests
         Assert.DoesNotContain("value=""10/03/2025""", b.Html)
     End Sub
 
+    <Fact> Sub Schedule_RemovedLinesDeletedOnSave()
+        Dim id = NewCourse("Course " & NewId(), 2)
+        Db.Scalar("insert into com_stu_course_mst_t (student_mst_id, course_mst_id, course_schedule_id) select 0, @i, min(course_schedule_id) from com_course_schedule_mst_t where course_mst_id = @i", "i", id)
+        Dim remove = Function(line As String)
+                         Dim b = Open("Course_schedule.aspx")
+                         b.Post(P & "ddlCourse", "", P & "ddlCourse", id.ToString())
+                         b.Post("", "", RowOf(b.Html, "grvStudentCourse", line) & "chkDelete", "on", P & "btn_del_level", "Remove Lines")
+                         Assert.DoesNotContain("value=""" & line & """", b.Html)
+                         Return b.Post("", "", P & "btnSubmit", "Save")
+                     End Function
+        Assert.Contains("Data Saved Successfully", remove("02/11/2025"))
+        Assert.Equal("01/11/2025", CStr(Db.Scalar("select string_agg(start_date::text, ',') from com_course_schedule_mst_t where course_mst_id = @i", "i", id)))
+        Assert.Contains("can not be deleted ,this schedule is in used.", remove("01/11/2025"))
+        Assert.Equal(1L, CLng(Db.Scalar("select count(*) from com_course_schedule_mst_t where course_mst_id = @i", "i", id)))
+    End Sub
+
     <Fact> Sub Schedule_Save()
         Dim id = NewCourse("Course " & NewId())
         Dim b = Open("Course_schedule.aspx")

@@ -125,6 +125,17 @@ Public Class InvoiceTests
         Assert.Equal(0L, CLng(Db.Scalar("SELECT count(*) FROM sytanix_invoice_dtl_t WHERE invoice_mst_id = @i", "i", id)))
     End Sub
 
+    <Fact>
+    Public Sub DeleteInvoice_LinesAlreadyGoneRefused()
+        Dim b = LoggedIn()
+        Dim id = NewInvoice(b)
+        b.Get("Invoice.aspx?INVOICE_MST_ID=" & id)
+        Db.Scalar("DELETE FROM sytanix_invoice_dtl_t WHERE invoice_mst_id = @i", "i", id)
+        Dim html = b.Post("", "", P & "btnDelete", "Delete")
+        Assert.Contains("ShowMsgBoxOnSuccess('Data Deletion Failed','Invoice.aspx')", html)
+        Assert.Equal(1L, CLng(Db.Scalar("SELECT count(*) FROM sytanix_invoice_mst_t WHERE invoice_mst_id = @i", "i", id)))
+    End Sub
+
     Private Shared Function LoadBills(b As Browser) As String
         b.Get("Invoice.aspx")
         Return b.Post("", "", P & "hfCustId", "1", P & "btnLoad", "Load Bills")

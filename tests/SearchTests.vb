@@ -114,6 +114,10 @@ Public Class SearchTests
         Assert.Contains(">" & report & "<", c.Html)
         Search(c, P & "drdReport", saved.Rows(0)("Report_Id").ToString())
         Assert.Equal({"N01", "N02"}, Rows(c.Html).Select(Function(r) r(2)))
+        c = Open("Search_utility.aspx?FormID=2100")
+        AddCondition(c, "Last Name", "rdStrEqualTo", P & "txtCon", "N02")
+        Search(c, P & "drdReport", saved.Rows(0)("Report_Id").ToString())
+        Assert.Equal({"N02"}, Rows(c.Html).Select(Function(r) r(2)))
     End Sub
 
     <Fact> Sub NewAndReset()

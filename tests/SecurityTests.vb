@@ -248,6 +248,19 @@ Public Class SecurityTests
     End Sub
 
     ' ---------- UserGroup_Rights ----------
+    <Fact> Sub Rights_HeaderShowsTheActionsOfTheModulesScreens()
+        Db.Scalar("insert into sec_action_mst_t (action_id, action_name) values (9, 'Approve')")
+        Db.Scalar("insert into sec_action_to_screen_mst_t (screen_id, action_id) select min(screen_id), 9 from sec_screen_mst_t where module_id = 1000")
+        Try
+            Dim b = Open("UserGroup_Rights.aspx")
+            b.Post("", "", P & "ddlModule", "6000", P & "ddlType", "3", P & "ddlGroup", "39", P & "btnLoadScreen", "Load")
+            Assert.Contains(">Delete<", b.Html)
+            Assert.DoesNotContain(">Approve<", b.Html)
+        Finally
+            Db.Scalar("delete from sec_action_to_screen_mst_t where action_id = 9; delete from sec_action_mst_t where action_id = 9")
+        End Try
+    End Sub
+
     <Fact> Sub Rights_SavedRightsGovernUserPage()
         Dim grp = "g" & NewId(), user = "ru" & NewId()
         Dim gid = NewGroup(grp)

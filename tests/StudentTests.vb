@@ -159,6 +159,53 @@ Public Class StudentTests
         b.Post("", "", P & "advancesearch", "Advanced Search")
         Assert.Contains("FormID=2100", b.Url)
     End Sub
+    <Fact> Sub Student_EnrolmentAndCompletionMail()
+        Dim last = "Mail" & NewId(), address = last & "@example.com"
+        Dim b = Open("Student.aspx")
+        For Each line In {(Row0, 1), (P & "grvStudentCourse$ctl03$", 2)}
+            b.Post(line.Item1 & "cboCourse", "", line.Item1 & "cboCourse", line.Item2.ToString())
+            b.Post(line.Item1 & "cboCourseDate", "", line.Item1 & "cboCourseDate", CStr(Db.Scalar("select min(course_schedule_id)::text from com_course_schedule_mst_t where course_mst_id = @c", "c", line.Item2)))
+        Next
+        b.Post("", "", P & "txtfName", "Eva", P & "txtlName", last, P & "txtBirthDate", "25/12/1990", P & "txtEmail", address, P & "btnSubmit", "Save")
+        Dim student = Db.Table("select student_mst_id, student_id from com_student_mst_t where last_name = @l", "l", last).Rows(0)
+        Dim root = New IO.DirectoryInfo(AppContext.BaseDirectory)
+        While Not IO.File.Exists(IO.Path.Combine(root.FullName, "run.sh")) : root = root.Parent : End While
+        Dim mails = Function() IO.Directory.GetFiles(IO.Path.Combine(root.FullName, "run", "mail", "new")).Select(AddressOf IO.File.ReadAllText).Where(Function(m) m.Contains("To: " & address)).ToList()
+        Dim enrolled = mails().Single()
+        Assert.Contains("Subject: Student Enrollment Details", enrolled)
+        For Each course In {1, 2}
+            Assert.Contains("<td>" & CStr(Db.Scalar("select course_name::text from com_course_mst_t where course_mst_id = @c", "c", course)) & "</td>", enrolled)
+        Next
+        Assert.Contains("<td>Username</td><td>" & student("student_id").ToString(), enrolled)
+        Assert.Contains("<td>Password</td><td>25121990", enrolled)
+        b.Get("Student.aspx?STUDENT_MST_ID=" & student("student_mst_id").ToString())
+        b.Post("", "", Row0 & "res", "chkP", P & "btnSubmit", "Save")
+        Assert.Contains("Data Updated Successfully", b.Html)
+        Dim completed = mails().Single(Function(m) m.Contains("Subject: Student Course completion Details"))
+        Assert.Contains("<td>" & CStr(Db.Scalar("select course_name::text from com_course_mst_t where course_mst_id = 1")) & "</td>", completed)
+        Assert.Equal(2, mails().Count)
+    End Sub
+
+    <Fact> Sub Student_MiscNumbers()
+        Dim id = NewStudent("Misc" & NewId())
+        Dim b = Open("Student.aspx?STUDENT_MST_ID=" & id)
+        Dim row = Function(type As String) Regex.Match(b.Html, "name=""([^""]*\$)mics_grid_hid_id"" value=""" &
+                      CStr(Db.Scalar("select misc_number_type_id::text from com_misc_number_type_mst_t where misc_number_type = @t", "t", type)) & """").Groups(1).Value
+        Dim vat = row("VAT Number"), passport = row("Passport No")
+        b.Post("", "", vat & "txt_mics_number_type", "BE-0123", passport & "txt_mics_number_type", "P555", passport & "txt_issue_Date", "01/02/2020",
+               passport & "txt_exp_date", "01/02/2030", P & "btnSubmit", "Save")
+        Assert.Contains("Data Updated Successfully", b.Html)
+        b.Get("Student.aspx?STUDENT_MST_ID=" & id)
+        Assert.Contains("value=""BE-0123""", b.Html)
+        Assert.Contains("value=""P555""", b.Html)
+        Assert.Contains("value=""01/02/2030""", b.Html)
+        b.Post("", "", vat & "txt_mics_number_type", "", passport & "txt_mics_number_type", "P777", P & "btnSubmit", "Save")
+        Dim rows = Db.Table("select misc_number::text, expiry_date from com_stu_misc_no_detl_mst_t where student_mst_id = @i", "i", id)
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Equal("P777", CStr(rows.Rows(0)(0)))
+        Assert.Equal(New Date(2030, 2, 1), CDate(rows.Rows(0)(1)))
+    End Sub
+
     ' ---------- Search_student ----------
     Private Shared Function Search(what As String, value As String) As Browser
         Dim b = Open("Search_student.aspx")
@@ -196,6 +243,10 @@ Public Class StudentTests
         Assert.Equal(10, Regex.Matches(b.Html, "\$chk_row""").Count)
         b.Post(P & "student_grid", "Page$2")
         Assert.Equal(2, Regex.Matches(b.Html, "\$chk_row""").Count)
+        b.Post(P & "student_grid", "Sort$Name")
+        b.Post(P & "student_grid", "Page$2")
+        Assert.True(b.Html.IndexOf(">Test Pg02" & id & "<") < b.Html.IndexOf(">Test Pg01" & id & "<"))
+        Assert.DoesNotContain("Pg12" & id, b.Html)
     End Sub
 
     <Fact> Sub SearchStudent_DeleteTicked()
@@ -307,6 +358,7 @@ Public Class StudentTests
         Dim pdf = Text.Encoding.Latin1.GetString(b.Bytes)
         Assert.StartsWith("%PDF", pdf)
         Assert.Contains("Test " & last, pdf)
+        Assert.Contains("Sytanix Diamond School", String.Join(" ", Regex.Matches(pdf, "\((.*?)\) Tj").Select(Function(m) m.Groups(1).Value)))
     End Sub
 
     ' ---------- rules and error paths ----------

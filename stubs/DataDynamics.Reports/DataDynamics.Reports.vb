@@ -200,16 +200,30 @@ Namespace DataDynamics.Reports.Rendering.Pdf
         Friend Shared Sub Write(file As String, title As String, tables As List(Of DataTable), landscape As Boolean)
             Dim w = If(landscape, 842, 595), h = If(landscape, 595, 842), m = 40, y = 0
             Dim pages As New List(Of Text.StringBuilder)
+            ' A value wider than its column goes on over the next lines, broken at a space where there is one.
+            Dim wrap = Function(s As String, max As Integer) As List(Of String)
+                           Dim lines As New List(Of String)
+                           Do While s.Length > max
+                               Dim cut = s.LastIndexOf(" "c, max)
+                               If cut <= 0 Then cut = max
+                               lines.Add(s.Substring(0, cut).TrimEnd())
+                               s = s.Substring(cut).TrimStart()
+                           Loop
+                           lines.Add(s)
+                           Return lines
+                       End Function
             Dim line = Sub(font As String, size As Integer, cells As IList(Of String))
-                           If pages.Count = 0 OrElse y < m + size Then pages.Add(New Text.StringBuilder()) : y = h - m
                            Dim cw = (w - 2 * m) / Math.Max(cells.Count, 1), max = Math.Max(1, CInt(cw / (size * 0.55)))
-                           For i = 0 To cells.Count - 1
-                               Dim s = cells(i).Replace(vbCr, " ").Replace(vbLf, " ")
-                               If s.Length > max Then s = s.Substring(0, max)
-                               s = s.Replace("\", "\\").Replace("(", "\(").Replace(")", "\)")
-                               pages.Last().Append(String.Format(CultureInfo.InvariantCulture, "BT /{0} {1} Tf {2:0.##} {3} Td ({4}) Tj ET" & vbLf, font, size, m + i * cw, y, s))
+                           Dim wrapped = cells.Select(Function(c) wrap(c.Replace(vbCr, " ").Replace(vbLf, " "), max)).ToList()
+                           Dim n = wrapped.Select(Function(c) c.Count).DefaultIfEmpty(1).Max()
+                           If pages.Count = 0 OrElse y < m + (size + 4) * n Then pages.Add(New Text.StringBuilder()) : y = h - m
+                           For i = 0 To wrapped.Count - 1
+                               For k = 0 To wrapped(i).Count - 1
+                                   Dim s = wrapped(i)(k).Replace("\", "\\").Replace("(", "\(").Replace(")", "\)")
+                                   pages.Last().Append(String.Format(CultureInfo.InvariantCulture, "BT /{0} {1} Tf {2:0.##} {3} Td ({4}) Tj ET" & vbLf, font, size, m + i * cw, y - k * (size + 4), s))
+                               Next
                            Next
-                           y -= size + 4
+                           y -= (size + 4) * n
                        End Sub
             line("F2", 14, {title})
             For Each t In tables
