@@ -36,13 +36,16 @@ Public Class Auto_Fill_Search
         cmd.Connection = con
         con.Open()
         Dim customers As New List(Of String)()
-        Dim sdr As SqlDataReader = cmd.ExecuteReader()
-        While sdr.Read()
-            ' CreateAutoCompleteItem pairs the shown text with a value. The client receives
-            ' Student_Mst_Id as the key of the chosen entry.
-            customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("FullName").ToString(), sdr("Student_Mst_Id").ToString()))
-        End While
-        con.Close()
+        Try
+            Dim sdr As SqlDataReader = cmd.ExecuteReader()
+            While sdr.Read()
+                ' CreateAutoCompleteItem pairs the shown text with a value. The client receives
+                ' Student_Mst_Id as the key of the chosen entry.
+                customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("FullName").ToString(), sdr("Student_Mst_Id").ToString()))
+            End While
+        Finally
+            con.Close()
+        End Try
         Return customers
     End Function
 
@@ -59,17 +62,21 @@ Public Class Auto_Fill_Search
         cmd.Connection = con
         con.Open()
         Dim customers As New List(Of String)()
-        Dim sdr As SqlDataReader = cmd.ExecuteReader()
-        While sdr.Read()
-            customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("FullName").ToString(), sdr("Student_Mst_Id").ToString()))
-        End While
-        con.Close()
+        Try
+            Dim sdr As SqlDataReader = cmd.ExecuteReader()
+            While sdr.Read()
+                customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("FullName").ToString(), sdr("Student_Mst_Id").ToString()))
+            End While
+        Finally
+            con.Close()
+        End Try
         Return customers
     End Function
 
     <WebMethod()> _
     <ScriptMethod()> _
     Public Function getDiamond_Shapes(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
 
             Dim param(1) As IDbDataParameter
@@ -81,7 +88,7 @@ Public Class Auto_Fill_Search
 
             ' The procedure must return COL1 as the key and COL2 as the display text, because the
             ' loop below reads those names.
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_DIAM_SHP_T", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_DIAM_SHP_T", param)
 
             Dim customers As New List(Of String)()
 
@@ -93,6 +100,7 @@ Public Class Auto_Fill_Search
         Catch ex As Exception
             ' Any failure in the lookup returns Nothing instead of an empty list, so the caller
             ' gets null and no error.
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
@@ -101,13 +109,14 @@ Public Class Auto_Fill_Search
     <WebMethod()> _
    <ScriptMethod()> _
     Public Function Get_ColorStone_Species(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
 
             Dim param(1) As IDbDataParameter
             param(0) = New SqlClient.SqlParameter("@LOOKUP_ID", 20)
             param(1) = New SqlClient.SqlParameter("@SHAPENAME", prefixText)
 
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_SPECIES_T", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_SPECIES_T", param)
 
             Dim customers As New List(Of String)()
 
@@ -117,6 +126,7 @@ Public Class Auto_Fill_Search
             dr.Close()
             Return customers
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
@@ -125,13 +135,14 @@ Public Class Auto_Fill_Search
     <WebMethod()> _
    <ScriptMethod()> _
     Public Function Get_ColorStone_Variety(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
 
             Dim param(1) As IDbDataParameter
             param(0) = New SqlClient.SqlParameter("@LOOKUP_ID", 21)
             param(1) = New SqlClient.SqlParameter("@SHAPENAME", prefixText)
 
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_VARIETY_T", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_VARIETY_T", param)
 
             Dim customers As New List(Of String)()
 
@@ -141,6 +152,7 @@ Public Class Auto_Fill_Search
             dr.Close()
             Return customers
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
@@ -149,12 +161,13 @@ Public Class Auto_Fill_Search
     <WebMethod()> _
   <ScriptMethod()> _
     Public Function Get_ColorStone_ColorQuality(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
             Dim param(1) As IDbDataParameter
             param(0) = New SqlClient.SqlParameter("@LOOKUP_ID", 17)
             param(1) = New SqlClient.SqlParameter("@SHAPENAME", prefixText)
 
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_COLORQUALITY_T", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_COLOR_STONE_COLORQUALITY_T", param)
 
 
             Dim customers As New List(Of String)()
@@ -165,6 +178,7 @@ Public Class Auto_Fill_Search
             dr.Close()
             Return customers
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
@@ -174,6 +188,7 @@ Public Class Auto_Fill_Search
     <WebMethod()> _
    <ScriptMethod()> _
     Public Function getDiamond_Jobs(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
 
             Dim param(2) As IDbDataParameter
@@ -182,7 +197,7 @@ Public Class Auto_Fill_Search
             param(1) = New SqlClient.SqlParameter("@locationid", 3)
             param(2) = New SqlClient.SqlParameter("@lookupvalue", prefixText)
 
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LVALUES_GET_SP", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LVALUES_GET_SP", param)
 
             Dim customers As New List(Of String)()
 
@@ -192,6 +207,7 @@ Public Class Auto_Fill_Search
             dr.Close()
             Return customers
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
@@ -211,11 +227,14 @@ Public Class Auto_Fill_Search
         cmd.Connection = con
         con.Open()
         Dim customers As New List(Of String)()
-        Dim sdr As SqlDataReader = cmd.ExecuteReader()
-        While sdr.Read()
-            customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("Employee_Name").ToString(), sdr("Employee_Mst_Id").ToString()))
-        End While
-        con.Close()
+        Try
+            Dim sdr As SqlDataReader = cmd.ExecuteReader()
+            While sdr.Read()
+                customers.Add(AutoCompleteExtender.CreateAutoCompleteItem(sdr("Employee_Name").ToString(), sdr("Employee_Mst_Id").ToString()))
+            End While
+        Finally
+            con.Close()
+        End Try
         Return customers
     End Function
 
@@ -223,13 +242,14 @@ Public Class Auto_Fill_Search
     <WebMethod()> _
   <ScriptMethod()> _
     Public Function Get_Dia_Shapes(ByVal prefixText As String) As List(Of String)
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
 
             Dim param(1) As IDbDataParameter
             param(0) = New SqlClient.SqlParameter("@LOOKUP_ID", 14)
             param(1) = New SqlClient.SqlParameter("@SHAPENAME", prefixText)
 
-            Dim dr As SqlClient.SqlDataReader = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_DIAM_SHP_T_FOR_GRADING", param)
+            dr = SQLHelper.ExecuteDataReader(Data.CommandType.StoredProcedure, "COM_LOOKUP_MST_DIAM_SHP_T_FOR_GRADING", param)
 
             Dim customers As New List(Of String)()
 
@@ -239,6 +259,7 @@ Public Class Auto_Fill_Search
             dr.Close()
             Return customers
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             Return Nothing
         End Try
 
