@@ -44,6 +44,9 @@ Public Class Change_Password
             drUser.Close()
             drUser = Nothing
         Catch ex As Exception
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBox('Data Save Failed');", True)
+        Finally
+            If drUser IsNot Nothing Then drUser.Close()
         End Try
     End Sub
 
