@@ -143,6 +143,8 @@ Public Class Check_Report_No
             txtAvailable.Text = dt.Rows(0)("Available").ToString()
             ' The table is kept in ViewState so grid paging can rebind without querying again.
             Me.ViewState("dtReportNos") = dt
+            _TotalRowCount = dt.Rows.Count
+            gvReportNumber.PageIndex = currentPage - 1
             gvReportNumber.DataSource = dt
             gvReportNumber.DataBind()
         Else
