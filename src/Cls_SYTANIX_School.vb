@@ -115,6 +115,7 @@ Public Class Cls_SYTANIX_School
             ' returned on this path.
             Return iBank
         Catch ex As Exception
+            SQLHelper.RollbackTransaction()
             Throw ex
         End Try
     End Function
@@ -576,6 +577,7 @@ Public Class Cls_SYTANIX_School
             Return dtBank
         Catch ex As Exception
             dtBank = Nothing
+            Throw ex
         End Try
     End Function
 End Class
