@@ -52,7 +52,9 @@ Public Class Course : Inherits System.Web.UI.Page
             Dim dt_sch As DataTable = dv_Sch.ToTable
 
             fncFillDropDownListWithDt(ddl_Sch, dt_sch, "SCHOOL_LOC", "SCH_MST_ID", "")
-            ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+            If ddl_Sch.Items.Count > 1 Then
+                ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+            End If
             Call Get_courses("", "")
         End If
         Dim dtcurrency As DataTable = New DataTable()
@@ -112,6 +114,7 @@ Public Class Course : Inherits System.Web.UI.Page
     Protected Sub bind_course(ByVal id As Integer)
         Dim dtr_course As SqlDataReader
         dtr_course = objCourse.get_details(Session("LocationId"), id)
+        Try
         If dtr_course.HasRows Then
 
             dtr_course.Read()
@@ -165,7 +168,9 @@ Public Class Course : Inherits System.Web.UI.Page
 
 
         End If
-        dtr_course.Close()
+        Finally
+            dtr_course.Close()
+        End Try
     End Sub
 
     Protected Sub btn_reset_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_reset.Click
