@@ -74,6 +74,7 @@ Partial Class Course_schedule
     Private Sub subLoadCombos()
         Dim dtr_Empty_Combo As SqlClient.SqlDataReader
         dtr_Empty_Combo = objCourse.get_all(0, 0, 0)
+        dtr_Empty_Combo.Close()
 
         Dim dtr As SqlClient.SqlDataReader
         dtr = clsCompany.getCountry
@@ -112,6 +113,7 @@ Partial Class Course_schedule
         Dim dtr As SqlClient.SqlDataReader
         dtr = objCourse.get_Schedule(hidScheduleId.Value, Session("LocationId"), 0, "", "", "")
 
+        Try
         While dtr.Read
             If Not IsDBNull(dtr.Item("SCH_ID")) Then ddl_sch.SelectedValue = dtr.Item("SCH_ID")
             ddl_sch_SelectedIndexChanged(Nothing, Nothing)
@@ -137,7 +139,9 @@ Partial Class Course_schedule
             End If
             hidRMC.Value = dtr.Item("Record_Modified_Count")
         End While
+        Finally
         dtr.Close()
+        End Try
         ddlCourse_SelectedIndexChanged(Nothing, Nothing)
     End Sub
 
@@ -348,7 +352,7 @@ Partial Class Course_schedule
                 dt.enter_by = Session("User_Name").ToString
                 dt.modify_by = Session("User_Name").ToString
                 dt.machine_name = Session("MACHINE_NAME").ToString
-                dt_Course.Add(dt)
+                If Not (dt.schedule_id = 0 And CType(grvStudentCourse.Rows(i).FindControl("chkDelete"), CheckBox).Checked) Then dt_Course.Add(dt)
             End If
         Next
         ''' SAVED LINES TAKEN OFF WITH THE DELETE BUTTON
@@ -561,7 +565,7 @@ Partial Class Course_schedule
             grvStudentCourse.DataSource = dt
             grvStudentCourse.DataBind()
         Catch ex As Exception
-
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBox('Unable to add a new line.');", True)
         End Try
 
     End Sub
@@ -617,7 +621,7 @@ Partial Class Course_schedule
             End If
 
         Catch ex As Exception
-
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBox('Unable to remove the selected lines.');", True)
         End Try
 
         ''''''SHOWING USER LINE WHILE DELETION OF LINE.
