@@ -50,6 +50,7 @@ Partial Public Class Currency
         btnNew.Visible = False
         Dim dtReader As SqlDataReader = objCommon.GetUserActionRights(1700, Session("UserRoleId"))
         If dtReader.HasRows = False Then
+            dtReader.Close()
             Response.Redirect("HomePG.aspx")
         End If
         While dtReader.Read
@@ -269,6 +270,8 @@ Partial Public Class Currency
     ''' <remarks></remarks>
     Protected Sub btnDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDelete.Click
         Dim success As Integer = 0
+        Dim failed As Boolean = False
+        Dim selected As Boolean = False
         Dim Id As String = ""
         Dim Display_name As String = ""
         Dim loc_Id As Integer
@@ -281,9 +284,15 @@ Partial Public Class Currency
                 hid_loc_name = DirectCast(gvCurrency.Rows(i).FindControl("hid_loc_id"), HiddenField)
                 loc_Id = hid_loc_name.Value
                 success = objCurrency.del_currency(gvCurrency.DataKeys(i).Value, loc_Id)
+                selected = True
+                If success <= 0 Then
+                    failed = True
+                End If
             End If
         Next
-        If success > 0 Then
+        If Not selected Then
+            ScriptManager.RegisterClientScriptBlock(Me.Page, Me.Page.GetType(), "Msg", "cntrl=pref_id + 'btnDelete';ShowMsgBox('Select Currency to Delete');", True)
+        ElseIf Not failed Then
             ScriptManager.RegisterClientScriptBlock(Me.Page, Me.Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('" & "Data Deleted Successfully" & "','Currency.aspx');", True)
         Else
             ScriptManager.RegisterClientScriptBlock(Me.Page, Me.Page.GetType(), "Msg", "cntrl=pref_id + 'btnDelete';ShowMsgBox('Currency is being used cannot Delete');", True)
