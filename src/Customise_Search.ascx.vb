@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Data
 Imports System.Data.OleDb
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Globalization
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -50,6 +51,7 @@ Public Class Customise_Search
             ViewState("Screen_Table_OR_View_Name") = drResult.Item("Screen_Table_OR_View_Name").ToString()
             Session("FORM_NAME") = drResult.Item("FORM_NAME").ToString()
         End While
+        drResult.Close()
     End Sub
 
     Private Sub FillReport()
@@ -516,6 +518,7 @@ Public Class Customise_Search
             fnFillGrid(rdStrNotEqualTo)
         End If
 
+        Try
         If rdNumBetween.Checked = True Then
             fnFillGrid(rdNumBetween, "N")
         ElseIf rdNumEqual.Checked = True Then
@@ -531,6 +534,8 @@ Public Class Customise_Search
         ElseIf rdNumNull.Checked = True Then
             fnFillGrid(rdNumNull, "N")
         End If
+        Catch ex As FormatException
+        End Try
 
         ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "fnSelTab();", True)
     End Sub
@@ -693,6 +698,7 @@ Public Class Customise_Search
         ElseIf strNo = "26" Then
             strRes = "[z]"
         Else
+            strRes = "[" + strNo + "]"
         End If
         Return strRes
     End Function
@@ -754,6 +760,7 @@ Public Class Customise_Search
     End Function
 
     Private Sub btnSrtLeft_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSrtLeft.Click
+        dtO = ViewState("dtO")
         For Each itemHeader As RepeaterItem In rptSelSort.Items
             If CType(itemHeader.FindControl("chkSort"), CheckBox).Checked = True Then
                 dtO = ViewState("dtO")
@@ -1016,6 +1023,7 @@ Public Class Customise_Search
                         End If
                     End If
                 Else
+                    fnCheckCond(txtSelCon.Text.Trim, CType(ViewState("dtSelCondition"), DataTable))
                     strCond = txtSelCon.Text.Trim
                     If Not ViewState("dtSelCondition") Is Nothing Then
                         Dim dtCond As DataTable = ViewState("dtSelCondition")
@@ -1190,6 +1198,17 @@ Public Class Customise_Search
         Next
         Return String.Join(" And ", parts)
     End Function
+
+    Private Sub fnCheckCond(ByVal strText As String, ByVal dtCond As DataTable)
+        If dtCond IsNot Nothing Then
+            For Each dr As DataRow In dtCond.Rows
+                If dr("Label").ToString <> "" Then strText = strText.Replace(dr("Label").ToString, " ")
+            Next
+        End If
+        If Not Regex.IsMatch(strText, "^(\s|\(|\)|\bAND\b|\bOR\b|\bNOT\b)*$", RegexOptions.IgnoreCase) Then
+            Throw New ArgumentException("Invalid filter condition.")
+        End If
+    End Sub
 
     Private Function fnConvert(ByVal strCrit As String) As String
         Dim strNew As String = ""
