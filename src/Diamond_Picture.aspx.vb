@@ -25,16 +25,16 @@ Public Class Diamond_Picture
             ViewState("Diamond_Picture_Mst_Id") = 0
             ViewState("Record_Modified_Count") = 0
             ViewState("Shape_Id") = ""
-            ViewState("srcname1") = ""
-            ViewState("srcname2") = ""
-            ViewState("srcname3") = ""
-            ViewState("srcname4") = ""
-            ViewState("srcname5") = ""
-            ViewState("Shape_Image") = ""
-            ViewState("Diamond_Name_Ext") = ""
-            ViewState("Shape_1_Ext") = ""
-            ViewState("Shape_2_Ext") = ""
-            ViewState("Shape_3_Ext") = ""
+            Session("srcname1") = ""
+            Session("srcname2") = ""
+            Session("srcname3") = ""
+            Session("srcname4") = ""
+            Session("srcname5") = ""
+            Session("Shape_Image") = ""
+            Session("Diamond_Name_Ext") = ""
+            Session("Shape_1_Ext") = ""
+            Session("Shape_2_Ext") = ""
+            Session("Shape_3_Ext") = ""
         End If
         SetActions()
     End Sub
@@ -78,20 +78,20 @@ Public Class Diamond_Picture
                 txtShape.Text = objDt.Rows(0)("Lookup_Value_Name").ToString
                 hidShapeCode.Value = objDt.Rows(0)("Shape_Code_Mst_Id")
                 hidcode.Value = objDt.Rows(0)("Shape_Code_Mst_Id")
-                Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+                Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
                 Literal2.Text += "width='80' height='60'><param name='movie' value='" + ConfigurationManager.AppSettings("Diamond_Pictures").ToString &
-                getShapePath(hidShapeCode.Value).ToString & objDt.Rows(0)("Shape_1_Name").ToString & "'/>"
+                getShapePath(hidShapeCode.Value).ToString & HttpUtility.HtmlEncode(objDt.Rows(0)("Shape_1_Name").ToString) & "'/>"
                 ''NEW
                 Literal2.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" + ConfigurationManager.AppSettings("Diamond_Pictures").ToString &
-                getShapePath(hidShapeCode.Value).ToString & objDt.Rows(0)("Shape_1_Name").ToString & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+                getShapePath(hidShapeCode.Value).ToString & HttpUtility.HtmlEncode(objDt.Rows(0)("Shape_1_Name").ToString) & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
                 Literal2.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
                 ''Shape 2  
-                Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+                Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
                 Literal3.Text += "width='80' height='60'><param name='movie' value='" + ConfigurationManager.AppSettings("Diamond_Pictures").ToString &
-                getShapePath(hidShapeCode.Value).ToString & objDt.Rows(0)("Shape_2_Name").ToString & "'/>"
+                getShapePath(hidShapeCode.Value).ToString & HttpUtility.HtmlEncode(objDt.Rows(0)("Shape_2_Name").ToString) & "'/>"
                 ''NEW
                 Literal3.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" + ConfigurationManager.AppSettings("Diamond_Pictures").ToString &
-                getShapePath(hidShapeCode.Value).ToString & objDt.Rows(0)("Shape_2_Name").ToString & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+                getShapePath(hidShapeCode.Value).ToString & HttpUtility.HtmlEncode(objDt.Rows(0)("Shape_2_Name").ToString) & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
                 Literal3.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
                 ''Shape 3   
                 Literal5.Text = "NO IMAGE"
@@ -189,30 +189,30 @@ Public Class Diamond_Picture
             AFU.SaveAs(Server.MapPath(ImageOriginalPath + strpath))
             Dim src_name As String = ImageOriginalPath + strpath
             If counter = 1 Then
-                Session("srcname1") = src_name
+                Session("srcname1") = HttpUtility.HtmlEncode(src_name)
                 Session("Shape_Image") = strpath
-                Literal5.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+                Literal5.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
                 Literal5.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname1") & "'/>"
                 ''NEW
-                Literal5.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname1") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+                Literal5.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname1") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
                 Literal5.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
             End If
             If counter = 3 Then
-                Session("srcname3") = src_name
+                Session("srcname3") = HttpUtility.HtmlEncode(src_name)
                 Session("Shape_1_Ext") = strpath
-                Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+                Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
                 Literal2.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname3") & "'/>"
                 ''NEW
-                Literal2.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname3") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+                Literal2.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname3") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
                 Literal2.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
             End If
             If counter = 4 Then
-                Session("srcname4") = src_name
+                Session("srcname4") = HttpUtility.HtmlEncode(src_name)
                 Session("Shape_2_Ext") = strpath
-                Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+                Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
                 Literal3.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname4") & "'/>"
                 ''NEW
-                Literal3.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname4") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+                Literal3.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname4") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
                 Literal3.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
             End If
         End If
@@ -221,27 +221,27 @@ Public Class Diamond_Picture
     End Sub
     Protected Sub btnP_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnP.Click
         Literal5.Text = ""
-        Literal5.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+        Literal5.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
         Literal5.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname1") & "'/>"
         ''NEW
-        Literal5.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname1") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+        Literal5.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname1") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
         Literal5.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
         Call Datalist1_loop_false()
     End Sub
     Protected Sub btnP2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnP2.Click
         Literal2.Text = ""
-        Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+        Literal2.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
         Literal2.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname3") & "'/>"
         ''NEW
-        Literal2.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname3") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+        Literal2.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname3") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
         Literal2.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
     End Sub
     Protected Sub btnP3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnP3.Click
         Literal3.Text = ""
-        Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0"
+        Literal3.Text = "<object classid='clsid:D27CDB6E-AE6D-11cf-96B8-444553540000' codebase='http://download.macromedia.com/pub/shockwave/cabs/flash/swflash.cab#version=9,0,28,0' "
         Literal3.Text += "width='80' height='60'><param name='movie' value='" & Session("srcname4") & "'/>"
         ''NEW
-        Literal3.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname4") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash"
+        Literal3.Text += "<param name='quality' value='high' /><param name='wmode' value='transparent' /><embed src='" & Session("srcname4") & "' quality='high' pluginspage='http://www.adobe.com/shockwave/download/download.cgi?P1_Prod_Version=ShockwaveFlash' "
         Literal3.Text += "type='application/x-shockwave-flash' width='80' height='60' wmode='transparent'></embed></object>"
     End Sub
     Protected Sub btn_submit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_submit.Click
@@ -258,9 +258,11 @@ Public Class Diamond_Picture
                 sh2 = objDiamondPic.Insert_update_Shape(fcn_Get_Shape2_Default)
             End If
             If Session("Shape_Image") <> Nothing Then
+                Dim shapeIds As Object = ViewState("Shape_Id")
                 ViewState("Shape_Id") = ""
                 hidDiamondCode.Value = retcount
                 sht = objDiamondPic.Insert_update_Shape(fcn_Get_Shape_Images)
+                ViewState("Shape_Id") = shapeIds
             End If
             For i As Integer = 0 To DataList1.Items.Count - 1 Step 1
                 If CType(DataList1.Items(i).FindControl("chkDiamond2"), CheckBox).Checked = True Then
@@ -473,7 +475,7 @@ Public Class Diamond_Picture
     Protected Sub DataList1_ItemDataBound(ByVal sender As Object, ByVal e As DataListItemEventArgs) Handles DataList1.ItemDataBound
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
             Dim cap As String = DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString
-            CType(e.Item.FindControl("sp1"), HtmlContainerControl).Attributes.Add("onmouseover", "ss('" + GetSwf(DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString).ToString().Replace("jpg", "swf") + "')")
+            CType(e.Item.FindControl("sp1"), HtmlContainerControl).Attributes.Add("onmouseover", "ss('" + HttpUtility.JavaScriptStringEncode(GetSwf(DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString).ToString().Replace("jpg", "swf")) + "')")
             Dim lbl As String = DataBinder.Eval(e.Item.DataItem, "DEFAULT_FLAG").ToString
             If lbl = "Y" Then
                 CType(e.Item.FindControl("chkDiamond2"), CheckBox).Checked = True
@@ -488,7 +490,7 @@ Public Class Diamond_Picture
     Protected Sub DataList2_ItemDataBound(ByVal sender As Object, ByVal e As DataListItemEventArgs) Handles DataList2.ItemDataBound
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
             Dim cap1 As String = DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString
-            CType(e.Item.FindControl("sp2"), HtmlContainerControl).Attributes.Add("onmouseover", "ss('" + GetSwf(DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString).ToString().Replace("jpg", "swf") + "')")
+            CType(e.Item.FindControl("sp2"), HtmlContainerControl).Attributes.Add("onmouseover", "ss('" + HttpUtility.JavaScriptStringEncode(GetSwf(DataBinder.Eval(e.Item.DataItem, "IMAGE_NAME").ToString).ToString().Replace("jpg", "swf")) + "')")
             Dim lbl1 As String = DataBinder.Eval(e.Item.DataItem, "DEFAULT_FLAG").ToString
             If lbl1 = "Y" Then
                 CType(e.Item.FindControl("chkDiamond3"), CheckBox).Checked = True
