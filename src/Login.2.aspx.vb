@@ -29,7 +29,7 @@ Partial Public Class LoginClient
             _obj = objUser.getLoginDetailsClient(txtUserName.Text, txtBirthDate1.Text)
 
             If Not (_obj.HasRows) Then
-
+                _obj.Close()
                 _obj = objUser.getLoginDetailsClientWithName(Trim(txtfirstName.Text), Trim(txtLastName.Text), txtBirthDate2.Text)
             End If
 
@@ -41,9 +41,9 @@ Partial Public Class LoginClient
 
                 URL = "StudentClietnt.aspx?id=" + StudentID
 
-                Response.Redirect(URL)
-
                 _obj.Close()
+
+                Response.Redirect(URL)
             Else
                 divInvalid.Visible = True
 
@@ -52,7 +52,7 @@ Partial Public Class LoginClient
             _obj.Close()
             _obj = Nothing
         Catch ex As Exception
-
+            divInvalid.Visible = True
         End Try
 
     End Sub
