@@ -43,7 +43,7 @@ Partial Class Login
 
                     UserName = Request.ServerVariables("REMOTE_ADDR")
                     If UserName <> "127.0.0.1" Then
-                        UserName = "192.168.9.131"
+                        UserName = Request.UserHostAddress
                     End If
                     Session("MACHINE_NAME") = UserName
 
@@ -70,6 +70,7 @@ Partial Class Login
             drUser.Close()
             drUser = Nothing
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
