@@ -112,12 +112,15 @@ Partial Public Class CourseCOmpletion
         Dim result As Long
         ' With no changed rows, no update is made and no message is shown.
         If oResult.Count > 0 Then
+            SQLHelper.BeginTransaction()
             result = clsStudent.UpdateCourseComplete(oResult)
             ' Only a negative result counts as failure; zero or any positive value is reported as
             ' saved.
             If result < 0 Then
+                SQLHelper.RollbackTransaction()
                 ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Save Failed','CourseCompletion.aspx');", True)
             Else
+                SQLHelper.CommitTransaction()
                 ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Saved Successfully','CourseCompletion.aspx');", True)
             End If
         Else

@@ -554,6 +554,7 @@ Partial Public Class MiscNoType
             Try
                 Dim comm As New SqlClient.SqlCommand
                 Dim val As Integer
+                SQLHelper.BeginTransaction()
                 comm.CommandType = CommandType.StoredProcedure
                 comm.CommandText = "COM_MISC_NUMBER_TYPE_MST_DEL_SP"
                 comm.Transaction = SQLHelper.Transaction
@@ -568,6 +569,7 @@ Partial Public Class MiscNoType
                 End With
                 comm.ExecuteNonQuery()
                 val = comm.Parameters("@MESSAGE").Value
+                SQLHelper.CommitTransaction()
                 comm.Dispose()
                 comm = Nothing
                 If Not val = 1 Then
@@ -576,6 +578,7 @@ Partial Public Class MiscNoType
                     ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Deleted Successfully','MiscNoType.aspx');", True)
                 End If
             Catch ex As Exception
+                SQLHelper.RollbackTransaction()
                 ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnError('Data Deletion failed');", True)
             End Try
         Else

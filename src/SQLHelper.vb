@@ -64,8 +64,10 @@ Public NotInheritable Class SQLHelper
             End If
 
             ' If Commit throws, Transaction is left set and the caller still has to roll it back.
+            Dim conn As SqlClient.SqlConnection = Transaction.Connection
             Transaction.Commit()
             Transaction = Nothing   '//Return the global variable to Nothing.
+            conn.Close()
             Return True
         Catch ex As Exception
 
@@ -84,8 +86,10 @@ Public NotInheritable Class SQLHelper
                 Throw New Exception("Programming error. Cannot commit transaction because the Transaction object is nothing.")
             End If
 
+            Dim conn As SqlClient.SqlConnection = Transaction.Connection
             Transaction.Rollback()
             Transaction = Nothing   '//Return the global variable to Nothing.
+            conn.Close()
             Return True
         Catch ex As Exception
 
@@ -129,13 +133,13 @@ Public NotInheritable Class SQLHelper
         OpenConnection()
         igisqlcommand = New SqlClient.SqlCommand()
         igisqlcommand.CommandType = CommandType.StoredProcedure
-        igisqlcommand.CommandText = "COM_COMPANY_MST_T_SP"
+        igisqlcommand.CommandText = proc
         igisqlcommand.Transaction = Transaction
         igisqlcommand.Connection = igisqlconnection
     End Sub
 
     ''' <summary>
-    ''' Failures are not raised. The caller gets 0, the same as a statement that matched no rows.
+    ''' Failures are raised to the caller, so a failed statement is not taken for 0 rows.
     ''' The connection is never closed here, because it belongs to the transaction and must stay
     ''' open until commit or rollback.
     ''' </summary>
@@ -146,8 +150,8 @@ Public NotInheritable Class SQLHelper
         Try
             ' The connection comes from the transaction, not the shared field, because later
             ' OpenConnection calls replace igisqlconnection. After Commit or Rollback a
-            ' transaction's Connection is Nothing, so reusing a finished transaction also ends in
-            ' the 0 return.
+            ' transaction's Connection is Nothing, so reusing a finished transaction also raises
+            ' an error.
             PrepareCommand(objIdbTransaction.Connection, objIdbTransaction, objIdbCommand, commandType, commandText, parameterValues)
             If objIdbCommand.Connection.State = ConnectionState.Closed Then
                 objIdbCommand.Connection.Open()
@@ -157,7 +161,7 @@ Public NotInheritable Class SQLHelper
             End If
             Return no_of_rows_affected
         Catch ex As Exception
-            Return no_of_rows_affected
+            Throw ex
         Finally
             If Not (objIdbCommand Is Nothing) Then
                 objIdbCommand.Dispose()
@@ -209,7 +213,7 @@ Public NotInheritable Class SQLHelper
 
     ''' <summary>
     ''' The connection is left open because the reader needs it while rows are read. Closing the
-    ''' reader does not close it, since no CommandBehavior.CloseConnection is passed.
+    ''' reader closes it too, since CommandBehavior.CloseConnection is passed.
     ''' </summary>
     Public Shared Function ExecuteDataReader(ByVal commandType As System.Data.CommandType, ByVal commandText As String) As SqlClient.SqlDataReader
         Dim dr As SqlClient.SqlDataReader
@@ -221,7 +225,7 @@ Public NotInheritable Class SQLHelper
                 .CommandType = commandType
                 .CommandText = commandText
             End With
-            dr = cmd.ExecuteReader
+            dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
         Catch sqlex As System.Data.SqlClient.SqlException
             Throw sqlex
         Catch ex As System.Exception
@@ -234,7 +238,7 @@ Public NotInheritable Class SQLHelper
 
     ''' <summary>
     ''' Returns the first column of the first row: Nothing when there are no rows, and DBNull.Value
-    ''' when that value is NULL. The connection is left open.
+    ''' when that value is NULL. The connection is closed after the call.
     ''' </summary>
     Public Shared Function ExecuteScalar(ByVal commandType As System.Data.CommandType, ByVal commandText As String) As Object
         Dim cmd As SqlClient.SqlCommand = New SqlClient.SqlCommand()
@@ -252,6 +256,9 @@ Public NotInheritable Class SQLHelper
         Catch ex As System.Exception
             Throw ex
         Finally
+            If cmd.Connection IsNot Nothing Then
+                cmd.Connection.Close()
+            End If
             cmd.Dispose()
         End Try
         Return obj
@@ -279,8 +286,8 @@ Public NotInheritable Class SQLHelper
 
     End Function
     ''' <summary>
-    ''' On failure the connection is closed and disposed before rethrowing. On success it stays
-    ''' open.
+    ''' On failure the connection is closed and disposed before rethrowing. On success it is
+    ''' closed.
     ''' </summary>
     Public Shared Function ExecuteScalar(ByVal commandType As System.Data.CommandType, ByVal commandText As String, ByVal ParamArray parameterValues() As IDbDataParameter) As Object
         Dim output As Object
@@ -293,6 +300,7 @@ Public NotInheritable Class SQLHelper
             End If
             If objIdbCommand.Connection.State = ConnectionState.Open Then
                 output = objIdbCommand.ExecuteScalar()
+                objIdbCommand.Connection.Close()
             End If
         Catch ex As Exception
             If objIdbCommand.Connection.State = ConnectionState.Open Then
@@ -339,7 +347,7 @@ Public NotInheritable Class SQLHelper
     End Function
 
     ''' <summary>
-    ''' On success the connection stays open for the returned reader.
+    ''' On success the connection stays open for the returned reader, and closing the reader closes it.
     ''' </summary>
     Public Shared Function ExecuteDataReader(ByVal commandType As System.Data.CommandType, ByVal commandText As String, ByVal ParamArray parameterValues() As IDbDataParameter) As SqlClient.SqlDataReader
         Dim objIdbCommand As IDbCommand = New SqlClient.SqlCommand()
@@ -350,7 +358,7 @@ Public NotInheritable Class SQLHelper
                 objIdbCommand.Connection.Open()
             End If
             If objIdbCommand.Connection.State = ConnectionState.Open Then
-                dr = objIdbCommand.ExecuteReader()
+                dr = objIdbCommand.ExecuteReader(CommandBehavior.CloseConnection)
             End If
         Catch ex As Exception
             If objIdbCommand.Connection.State = ConnectionState.Open Then
@@ -401,9 +409,10 @@ Public NotInheritable Class SQLHelper
             If objIdbCommand.Connection.State = ConnectionState.Open Then
                 objSqlDataAdapter.SelectCommand = objIdbCommand
                 objDataTable = New DataTable()
-                ' Fill leaves an already open connection open, so it stays open after a successful
+                ' Fill leaves an already open connection open, so it is closed after a successful
                 ' call.
                 objSqlDataAdapter.Fill(objDataTable)
+                objIdbCommand.Connection.Close()
             End If
         Catch ex As Exception
 
@@ -440,6 +449,7 @@ Public NotInheritable Class SQLHelper
                 objSqlDataAdapter.SelectCommand = objIdbCommand
                 objDataTable = New DataSet()
                 objSqlDataAdapter.Fill(objDataTable)
+                objIdbCommand.Connection.Close()
             End If
         Catch ex As Exception
             If objIdbCommand.Connection.State = ConnectionState.Open Then

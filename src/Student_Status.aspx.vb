@@ -179,10 +179,13 @@ Public Class Student_Status
 
     Private Sub btn_Save_Click(sender As Object, e As EventArgs) Handles btn_Save.Click
         If gvStu_Status.Rows.Count > 0 Then
+            SQLHelper.BeginTransaction()
             Dim intMstID As Integer = objStuStatus.Update_Student_Course(getStudentCourse())
             If intMstID > 0 Then
+                SQLHelper.CommitTransaction()
                 ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Saved Successfully','Student_Status.aspx');", True)
             Else
+                SQLHelper.RollbackTransaction()
                 ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBoxOnSuccess('Data Save Failed','Student_Status.aspx');", True)
             End If
         End If
