@@ -330,8 +330,8 @@ Public Class SYTANIX_School
             End If
 
             Me.ViewState("rec_modify") = dr("Record_Modified_Count")
-            dr.Close()
         End If
+        dr.Close()
     End Function
 
     Protected Sub searchResult_Click(ByVal sender As Object, ByVal e As EventArgs) Handles searchResult.Click
@@ -379,10 +379,12 @@ Public Class SYTANIX_School
         Me.clsCommon = New clsCommon()
         Dim dtrAction As SqlDataReader = Me.clsCommon.GetUserActionRights(2300, CStr(Session("UserRoleId")))
         While dtrAction.Read
+            If dtrAction("Action_Id") = Action.ActionInsert Then
+                access = 1
+            End If
             If dtrAction("Action_Id") = Action.ActionInsert And Me.ViewState("sch_id").ToString = "0" Then
                 btn_submit.Visible = True
                 btn_reset.Visible = True
-                access = 1
             End If
             If dtrAction("Action_Id") = Action.ActionUpdate And Not Me.ViewState("sch_id").ToString = "0" Then
                 btn_submit.Visible = True
@@ -397,6 +399,9 @@ Public Class SYTANIX_School
                 btn_delete.Visible = True
             End If
         End While
+        If access = 1 And btn_submit.Visible And Not Me.ViewState("sch_id").ToString = "0" Then
+            Btn_New.Visible = True
+        End If
         dtrAction.Close()
     End Sub
 
