@@ -170,6 +170,9 @@ Partial Class Search_Invoice
 
         Dim dtInv As DataTable = New DataTable
         dtInv = ViewState("Invoice")
+        If Not dtInv Is Nothing AndAlso CStr(ViewState("Sort_expre")) <> "" Then
+            dtInv.DefaultView.Sort = String.Format("{0} {1}", CStr(ViewState("Sort_expre")), CStr(ViewState("sortOrder")))
+        End If
         gvInvoice.DataSource = dtInv
         gvInvoice.DataBind()
         gvInvoice.PageIndex = e.NewPageIndex
