@@ -42,6 +42,8 @@ Public Class Search_Schedule
                                 If (q(3) <> "SortOrder") Then
                                     sort_order = q(3)
                                 End If
+                                ViewState("Sort_expre") = sort_exp
+                                ViewState("sortOrder") = sort_order
                                 Search(sort_exp, sort_order)
                                 Dim objgvCourse As New System.Web.UI.WebControls.GridViewPageEventArgs(dr_pagenum)
                                 Call gvCourse_PageIndexChanging(gvCourse, objgvCourse)
@@ -143,8 +145,9 @@ Public Class Search_Schedule
 #Region "Event For Sorting gridview"
     Protected Sub gvCourse_Sorting(sender As Object, e As System.Web.UI.WebControls.GridViewSortEventArgs) Handles gvCourse.Sorting
         ViewState("Sort_expre") = e.SortExpression.ToString()
+        Dim newSortOrder As String = sortOrder
         '-------------------------code for sorting in grid
-        If Session("RESULT_QUERY").ToString() <> "" Then
+        If Session("RESULT_QUERY") IsNot Nothing AndAlso Session("RESULT_QUERY").ToString() <> "" Then
             Dim CityCourseQuery As String = Session("RESULT_QUERY").ToString()
             Dim arr() As String = CityCourseQuery.Split("~"c)
 
@@ -158,9 +161,9 @@ Public Class Search_Schedule
 
                 Else
                     If ViewState("sortOrder").ToString() = "desc" Then
-                        CityCourseQuery = arr(0) & "~" & arr(1) & "~" & "sortExpression" & "~" & "desc"
+                        CityCourseQuery = arr(0) & "~" & arr(1) & "~" & ViewState("Sort_expre").ToString() & "~" & "desc"
                     Else
-                        CityCourseQuery = arr(0) & "~" & arr(1) & "~" & "sortExpression" & "~" & "asc"
+                        CityCourseQuery = arr(0) & "~" & arr(1) & "~" & ViewState("Sort_expre").ToString() & "~" & "asc"
                     End If
                 End If
 
@@ -168,7 +171,7 @@ Public Class Search_Schedule
 
             End If
         End If
-        Call a(e.SortExpression, sortOrder)
+        Call a(e.SortExpression, newSortOrder)
     End Sub
 #End Region
 
@@ -186,6 +189,7 @@ Public Class Search_Schedule
         sdrActionRights = objCommon.GetUserActionRights(2200, CStr(Session("UserRoleId")))
 
         If Not sdrActionRights.HasRows Then
+            sdrActionRights.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While sdrActionRights.Read
@@ -301,7 +305,7 @@ Public Class Search_Schedule
     End Sub
     Private Sub gvCourse_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles gvCourse.PageIndexChanging
         gvCourse.PageIndex = e.NewPageIndex
-        If Session("RESULT_QUERY").ToString() <> "" Then
+        If Session("RESULT_QUERY") IsNot Nothing AndAlso Session("RESULT_QUERY").ToString() <> "" Then
             Dim existingQuery As String = Session("RESULT_QUERY").ToString()
             Dim arr() As String = existingQuery.Split("~"c)
 
@@ -309,17 +313,17 @@ Public Class Search_Schedule
 
                 If ViewState("Sort_expre").ToString() = "" Then
 
-                    existingQuery = arr(0) & "~" & e.NewPageIndex.ToString() & "~sortExpression~" & sortOrder.ToString()
+                    existingQuery = arr(0) & "~" & e.NewPageIndex.ToString() & "~sortExpression~" & ViewState("sortOrder").ToString()
 
                 Else
 
-                    existingQuery = arr(0) & "~" & e.NewPageIndex.ToString() & "~" & ViewState("Sort_expre").ToString() & "~" & sortOrder.ToString()
+                    existingQuery = arr(0) & "~" & e.NewPageIndex.ToString() & "~" & ViewState("Sort_expre").ToString() & "~" & ViewState("sortOrder").ToString()
 
                 End If
                 Session("RESULT_QUERY") = existingQuery
             End If
         End If
-        Call Search(ViewState("Sort_expre").ToString(), sortOrder)
+        Call Search(ViewState("Sort_expre").ToString(), ViewState("sortOrder").ToString())
     End Sub
 
     Private Sub advancesearch_Click(sender As Object, e As EventArgs) Handles advancesearch.Click
@@ -328,6 +332,17 @@ Public Class Search_Schedule
 
     Private Sub btnHidDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHidDelete.Click
         Dim result As Integer = 0
+        Dim canDelete As Boolean = False
+        Dim sdrDeleteRights As SqlDataReader = objCommon.GetUserActionRights(2200, CStr(Session("UserRoleId")))
+        While sdrDeleteRights.Read
+            If sdrDeleteRights.Item("Action_Id") = CALRIVEX.ModComm.Action.ActionDelete Then
+                canDelete = True
+            End If
+        End While
+        sdrDeleteRights.Close()
+        If Not canDelete Then
+            Exit Sub
+        End If
         For g As Integer = 0 To gvCourse.Rows.Count - 1
             Dim chk As CheckBox = DirectCast(gvCourse.Rows(g).FindControl("cust_grid_check"), CheckBox)
             If chk.Checked = True Then
