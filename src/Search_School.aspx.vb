@@ -33,7 +33,7 @@ Public Class Search_School
                     If Session("RESULT_QUERY").ToString().Contains("select SCH_MST_ID,SCHOOL_NAME") Then
                         Dim dt As New DataTable()
                         Dim get_query As String = Session("RESULT_QUERY").ToString()
-                        Dim dtstr() As String = get_query.Split("~"c)
+                        Dim dtstr() As String = SplitQuery(get_query)
                         dt = ModComm.Execute_qyery(dtstr(0))
                         If dt.Rows.Count > 0 Then
                             dataview = New DataView()
@@ -57,6 +57,10 @@ Public Class Search_School
                             If dtstr(3) <> "SortOrder" Then
                                 str_Sort_dir = dtstr(3)
                             End If
+                            If str_Srot_expr <> "" Then
+                                dataview.Sort = String.Format("{0} {1}", str_Srot_expr, str_Sort_dir)
+                            End If
+                            gvCourse.PageIndex = pgnumber
                             gvCourse.DataSource = dataview
                             gvCourse.DataBind()
                             If gvCourse.Rows.Count > 0 Then
@@ -105,6 +109,7 @@ Public Class Search_School
         Dim Obj_clsCommon As New clsCommon
         Dim reader As SqlDataReader
         reader = Obj_clsCommon.GetUserActionRights(2300L, Session("UserRoleId"))
+        Try
         'If the role of looged in user is not defined, redirect to homepage
         If reader.HasRows = False Then
             Response.Redirect("HomePG.aspx")
@@ -126,7 +131,20 @@ Public Class Search_School
             End While
             reader.Close()
         End If
+        Finally
+            reader.Close()
+        End Try
     End Sub
+
+    Private Function SplitQuery(ByVal value As String) As String()
+        Dim parts() As String = value.Split("~"c)
+        Dim result(3) As String
+        result(0) = String.Join("~", parts, 0, parts.Length - 3)
+        result(1) = parts(parts.Length - 3)
+        result(2) = parts(parts.Length - 2)
+        result(3) = parts(parts.Length - 1)
+        Return result
+    End Function
 
     Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
 
@@ -147,7 +165,7 @@ Public Class Search_School
         End If
         Dim dataview As New DataView
 
-        If dtSearchResult Is Nothing = True Or dtSearchResult.Rows.Count = 0 Then
+        If dtSearchResult Is Nothing = True OrElse dtSearchResult.Rows.Count = 0 Then
             gvCourse.DataSource = Nothing
             gvCourse.DataBind()
             If page_index <> 0 Then
@@ -161,16 +179,20 @@ Public Class Search_School
             End If
 
             Dim query As String = get_query()
-            Dim dtstr() As String = query.Split("~"c)
+            Dim dtstr() As String = SplitQuery(query)
             If sortExp = "" Then
                 dtstr(2) = "sortExpression"
+            Else
+                dtstr(2) = sortExp
             End If
 
             If sortDir = "" Then
                 dtstr(3) = "SortOrder"
+            Else
+                dtstr(3) = sortDir
             End If
 
-            Session("RESULT_QUERY") = dtstr(0) + "~" + "0" + "~" + dtstr(2) + "~" + dtstr(3)
+            Session("RESULT_QUERY") = dtstr(0) + "~" + page_index.ToString() + "~" + dtstr(2) + "~" + dtstr(3)
 
             gvCourse.DataSource = dataview
             gvCourse.DataBind()
