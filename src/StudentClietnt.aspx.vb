@@ -88,7 +88,7 @@ Partial Public Class StudentClietnt
         Try
             Dim strNewPath As String
             strPDFpath = Server.MapPath(ConfigurationManager.AppSettings("CrtificatePDF").ToString())
-            For Each Filename In Directory.GetFiles(strPDFpath, "*" + strReport + "*.*")
+            For Each Filename In Directory.GetFiles(strPDFpath, strReport + ".*")
                 File.Delete(Filename)
             Next
 
@@ -109,7 +109,7 @@ Partial Public Class StudentClietnt
             Dim printersettings As System.Collections.Specialized.NameValueCollection = printerrenderer.GetSupportedSettings.GetSettings()
             Runtime.Render(printerrenderer, Filestream, printersettings)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
