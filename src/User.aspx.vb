@@ -277,7 +277,7 @@ Public Class User
             objUserDtl.Rmc = hfRmc.Value + 1
         End If
         objUserDtl.MachineName = getMachineName()
-        objUserDtl.School = Replace(hidSchoolIndex.Value, ",", "_").Remove(hidSchoolIndex.Value.Length - 1)
+        objUserDtl.School = If(hidSchoolIndex.Value.Length > 0, Replace(hidSchoolIndex.Value, ",", "_").Remove(hidSchoolIndex.Value.Length - 1), "")
         colUsers.Add(objUserDtl)
 
         Return colUsers
@@ -338,7 +338,8 @@ Public Class User
             End While
             dtrUser.Close()
         Catch ex As Exception
-
+            dtrUser.Close()
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "LoadErr", "ShowMsgBoxOnError('User Details Load Failed');", True)
         End Try
     End Sub
 
@@ -384,7 +385,8 @@ Public Class User
                 Return True
             End If
         Catch ex As Exception
-
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "Msg", "ShowMsgBoxOnError('Data Save Failed');addEventToControls();;", True)
+            Return False
         End Try
     End Function
 
@@ -720,6 +722,7 @@ Public Class User
 
             ddlDefaultPage.Focus()
             SetGroup(Val(hidUserId.Value))
+            SetDepartment(Val(hidUserId.Value))
             SetActions()
             btnNew.Visible = True
         End If
