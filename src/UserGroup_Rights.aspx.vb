@@ -29,15 +29,15 @@ Public Class UserGroup_Rights
             If Not Request.QueryString("MID") = "" Then
                 hid1.Value = Request.QueryString("MID")
                 If Not hid1.Value = "" Then
-                    ddlModule.SelectedItem.Value = CLng(hid1.Value)
+                    ddlModule.SelectedIndex = ddlModule.Items.IndexOf(ddlModule.Items.FindByValue(CStr(CLng(hid1.Value))))
                 End If
                 hid2.Value = Request.QueryString("ST")
                 If Not hid2.Value = "" Then
-                    ddlType.SelectedItem.Text = hid2.Value
+                    ddlType.SelectedIndex = ddlType.Items.IndexOf(ddlType.Items.FindByText(hid2.Value))
                 End If
                 hid3.Value = Request.QueryString("GID")
                 If Not hid3.Value = "" Then
-                    ddlGroup.SelectedItem.Value = CLng(hid3.Value)
+                    ddlGroup.SelectedIndex = ddlGroup.Items.IndexOf(ddlGroup.Items.FindByValue(CStr(CLng(hid3.Value))))
                 End If
 
                 hidfilter1.Value = Request.QueryString("MIDF")
@@ -240,7 +240,7 @@ Public Class UserGroup_Rights
         Dim actId As Int64 = 0
         Dim cellData As TableCell
 
-        Dim dtrAction As SqlClient.SqlDataReader
+        Dim dtrAction As SqlClient.SqlDataReader = Nothing
 
         Try
             'to get the one customized at module's /group/screen  levels
@@ -418,6 +418,11 @@ Public Class UserGroup_Rights
                 btnSubmit.Visible = True
             End If
         Catch ex As Exception
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "ShowMsgBox_onlyShow('Rights could not be loaded.');", True)
+        Finally
+            If dtrAction IsNot Nothing AndAlso Not dtrAction.IsClosed Then
+                dtrAction.Close()
+            End If
         End Try
 
     End Sub
