@@ -63,6 +63,7 @@ Public Class User_Group
         Dim drActions As SqlClient.SqlDataReader
         drActions = objCommon.GetUserActionRights(6100, Session("UserRoleId"))
         If Not drActions.HasRows Then
+            drActions.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While drActions.Read
@@ -102,6 +103,7 @@ Public Class User_Group
             dr.Close()
             hidgdCountAss.Value = gdOverride.Rows.Count
         Else
+            dr.Close()
             gdOverride.DataSource = Nothing
             gdOverride.DataBind()
             hidgdCountAss.Value = 0
@@ -122,6 +124,7 @@ Public Class User_Group
             dr.Close()
             hidgdCountUs.Value = gdUsers.Rows.Count
         Else
+            dr.Close()
             gdUsers.DataSource = Nothing
             gdUsers.DataBind()
             hidgdCountUs.Value = 0
@@ -129,17 +132,22 @@ Public Class User_Group
     End Sub
 
     Private Sub setUserRole(ByVal userRoleId As Integer)
-        Dim dr As SqlClient.SqlDataReader
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
             dr = mclsUserRole.GetUserRole(userRoleId, "")
             While dr.Read()
                 txtGroupName.Text = dr.Item("UserRoleName")
-                txtDescription.Text = dr.Item("UserRoleDescription")
+                txtDescription.Text = dr.Item("UserRoleDescription").ToString
                 lblUserID.Text = userRoleId
                 hfRmc.Value = dr.Item("Rmc")
             End While
             dr.Close()
         Catch ex As Exception
+            Throw
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
         End Try
 
     End Sub
@@ -193,10 +201,10 @@ Public Class User_Group
     Private Function CheckUnique() As Boolean
         Dim groupName As String
         Dim userRoleId As Integer
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
             groupName = Trim(txtGroupName.Text)
             userRoleId = CInt(Val(lblUserID.Text))
-            Dim dr As SqlClient.SqlDataReader
             dr = mclsUserRole.GetUserRole(0, "")
             CheckUnique = False
             While dr.Read()
@@ -217,6 +225,11 @@ Public Class User_Group
             dr.Close()
             Return CheckUnique
         Catch ex As Exception
+            Throw
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
         End Try
     End Function
 
