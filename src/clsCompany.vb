@@ -156,7 +156,7 @@ Public Class clsCompany
             End If
 
             'updating emails
-            result = UpdateEmails(colEmail, result)
+            result = UpdateEmails(colEmail, comp.compId)
             If result <= 0 Then
                 SQLHelper.RollbackTransaction()
                 Return result
@@ -537,6 +537,10 @@ Public Class clsCompany
         Catch ex As Exception
             ' Any exception becomes -4, including one rethrown by Update_Comp_Mics_type_pararmeter
             ' after it rolled back; callers treat it as failure.
+            If Not mCommand Is Nothing Then
+                mCommand.Dispose()
+                mCommand = Nothing
+            End If
             Return -4
         End Try
         ' Each row overwrites result, so this is the @MESSAGE of the last row only.
