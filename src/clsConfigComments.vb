@@ -161,8 +161,16 @@ Public Class clsConfigComments
 
         Catch ex As Exception
             res = -1
-            tran.Rollback()
+            If tran IsNot Nothing Then
+                tran.Rollback()
+            End If
             Return res
+        Finally
+            If tran IsNot Nothing Then
+                tran.Dispose()
+            End If
+            db.Connection.Close()
+            db.Dispose()
         End Try
 
     End Function
@@ -205,8 +213,16 @@ Public Class clsConfigComments
 
         Catch ex As Exception
             res = -1
-            tran.Rollback()
+            If tran IsNot Nothing Then
+                tran.Rollback()
+            End If
             Return res
+        Finally
+            If tran IsNot Nothing Then
+                tran.Dispose()
+            End If
+            db.Connection.Close()
+            db.Dispose()
         End Try
 
     End Function
