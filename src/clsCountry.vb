@@ -38,7 +38,7 @@ Public Class clsCountry
         Try
             Return SQLHelper.ExecuteDataTable(CommandType.StoredProcedure, "COM_COUNTRY_MST_GET_ALL_SP")
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
     End Function
 
@@ -60,7 +60,7 @@ Public Class clsCountry
             sqlparams(0) = New SqlParameter("@COUNTRY_NAME", country)
             Return SQLHelper.ExecuteDataTable(CommandType.StoredProcedure, "COM_COUNTRY_MST_GET_SP", sqlparams)
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
     End Function
 
@@ -87,12 +87,14 @@ Public Class clsCountry
 
         Catch ex As Exception
 
-            ' This path falls through to the end of the function and returns 0, which the
-            ' caller cannot tell apart from a zero result from the procedure.
+            ' This path rolls back the open transaction and passes the exception on to the
+            ' caller, so it cannot be mistaken for a zero result from the procedure.
             If Not m_command Is Nothing Then
                 m_command.Dispose()
                 m_command = Nothing
             End If
+            SQLHelper.RollbackTransaction()
+            Throw
 
         End Try
 
