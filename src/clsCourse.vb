@@ -314,6 +314,7 @@ Public Class clsCourse
             params(4) = New SqlParameter("@school_id", schoolID)
             params(5) = New SqlParameter("@Sqlquery", query)
             params(5).Direction = ParameterDirection.Output
+            params(5).Size = -1
 
             Dim dt As DataTable = SQLHelper.ExecuteDataTable(CommandType.StoredProcedure, "COM_COURSE_SCHEDULE_SEARCH_SP", params)
             query = params(5).Value()
@@ -336,6 +337,7 @@ Public Class clsCourse
             params(4) = New SqlParameter("@school_id", schoolID)
             params(5) = New SqlParameter("@Sqlquery", query)
             params(5).Direction = ParameterDirection.Output
+            params(5).Size = -1
 
             Dim dt As DataTable = SQLHelper.ExecuteDataTable(CommandType.StoredProcedure, "COM_COURSE_SCHEDULE_SEARCH_SP1", params)
             query = params(5).Value()
@@ -459,11 +461,14 @@ Public Class clsCourse
                     Case Else
                         If Update_Stu_Course_parameter(CouSchedule1, stdcomm) = 1 Then
                             stdcomm.ExecuteNonQuery()
-                            ' A zero or negative @MESSAGE here does not stop the loop; only the
-                            ' value from the final executed row reaches the caller.
+                            ' A zero or negative @MESSAGE here stops the loop and reaches the
+                            ' caller, so InsertSchedule rolls back the batch.
                             InsertScheduleData = stdcomm.Parameters("@MESSAGE").Value
                             stdcomm.Dispose()
                             stdcomm = Nothing
+                            If InsertScheduleData <= 0 Then
+                                Return InsertScheduleData
+                            End If
                         Else
                             ' -2 means the parameters could not be built. Rows already executed
                             ' stay in the open transaction, and InsertSchedule rolls them back
