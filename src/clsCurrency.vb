@@ -55,6 +55,7 @@ Public Class clsCurrency
                 SQLHelper.RollbackTransaction()
             End If
         Catch ex As Exception
+            pintRecordsAffected = -1
             SQLHelper.RollbackTransaction()
         End Try
 
@@ -96,6 +97,7 @@ Public Class clsCurrency
                 SQLHelper.RollbackTransaction()
             End If
         Catch ex As Exception
+            pintRecordsAffected = -1
             SQLHelper.RollbackTransaction()
         End Try
 
@@ -147,18 +149,21 @@ Public Class clsCurrency
         With m_com
             .Parameters("@Message").Direction = ParameterDirection.Output
         End With
+        Dim blnOpened As Boolean = False
         Try
-            ' Opens the connection only if it is closed, and closes it after the call.
+            ' Opens the connection only if it is closed, and closes it after the call if it opened it.
             If (m_com.Connection.State = ConnectionState.Closed) Then
                 m_com.Connection.Open()
+                blnOpened = True
             End If
             m_com.ExecuteNonQuery()
-            If (m_com.Connection.State = ConnectionState.Open) Then
-                m_com.Connection.Close()
-            End If
         Catch ex As Exception
             SQLHelper.RollbackTransaction()
             Return -1
+        Finally
+            If blnOpened AndAlso (m_com.Connection.State = ConnectionState.Open) Then
+                m_com.Connection.Close()
+            End If
         End Try
 
         ' Any negative @MESSAGE is returned as -1, so callers can test for -1 alone.
