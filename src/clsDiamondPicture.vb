@@ -274,6 +274,13 @@ Public Class clsDiamondPicture
                 Call SQLHelper.igisqlconnection.Close()
             End If
         Catch ex As Exception
+            If m_command IsNot Nothing Then
+                m_command.Dispose()
+                m_command = Nothing
+            End If
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                Call SQLHelper.igisqlconnection.Close()
+            End If
         End Try
         Return int_
     End Function
@@ -291,7 +298,7 @@ Public Class clsDiamondPicture
 
             With m_command.Parameters
 
-                .Add(New SqlParameter("@Plotting", SqlDbType.VarChar)).Value = enumobj.pobject
+                .Add(New SqlParameter("@Plotting", SqlDbType.NVarChar)).Value = enumobj.pobject
                 .Add(New SqlParameter("@Machine_Name", SqlDbType.VarChar)).Value = enumobj.Machine_name
                 ' report_id is a String bound to an Int parameter. A non-numeric value fails when
                 ' the command executes and the method returns 0.
@@ -315,6 +322,13 @@ Public Class clsDiamondPicture
                 Call SQLHelper.igisqlconnection.Close()
             End If
         Catch ex As Exception
+            If m_command IsNot Nothing Then
+                m_command.Dispose()
+                m_command = Nothing
+            End If
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                Call SQLHelper.igisqlconnection.Close()
+            End If
             Return 0
         End Try
         Return int_
