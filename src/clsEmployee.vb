@@ -445,9 +445,10 @@ Public Class clsEmployee
                 If (Update_Emp_add_parameter(empadd, Emp_id, m_emp_command) = 1) Then
 
                     m_emp_command.ExecuteNonQuery()
-                    ' The loop does not stop on a negative @MESSAGE. The value returned is the
-                    ' last row's message, or -2 or -4 if a row ended the loop early.
+                    ' The loop stops on a negative @MESSAGE and returns it. Otherwise the value
+                    ' returned is the last row's message, or -2 or -4 if a row ended the loop early.
                     insert_update_emp_add_mst = CType(m_emp_command.Parameters("@MESSAGE").Value, Integer)
+                    If insert_update_emp_add_mst < 0 Then Return insert_update_emp_add_mst
                     m_emp_command.Dispose()
                     m_emp_command = Nothing
                 Else
@@ -572,7 +573,7 @@ Public Class clsEmployee
                 If emp_class.lev_date = "" Then
                     .Add(New SqlClient.SqlParameter("@M_Leave_Date", SqlDbType.DateTime)).Value = System.Data.SqlTypes.SqlDateTime.Null
                 Else
-                    .Add(New SqlClient.SqlParameter("@M_Leave_Date", SqlDbType.VarChar)).Value = Getdate1(emp_class.lev_date)
+                    .Add(New SqlClient.SqlParameter("@M_Leave_Date", SqlDbType.DateTime)).Value = Getdate1(emp_class.lev_date)
                 End If
                 .Add(New SqlClient.SqlParameter("@M_Designation_Id", SqlDbType.Int)).Value = ModComm.FormatNumberDataForZero(emp_class.Design_id)
                 .Add(New SqlClient.SqlParameter("@M_Birth_Place", SqlDbType.VarChar)).Value = emp_class.birth_place
@@ -727,8 +728,7 @@ Public Class clsEmployee
 
     ''' <summary>
     ''' Runs outside any Try, so errors go to the caller. It opens the shared connection only when
-    ''' it is closed, but closes it afterwards whenever it is open, including when it was already
-    ''' open on entry.
+    ''' it is closed, and closes it afterwards only when it opened it here.
     ''' </summary>
     Public Function fcn_Delete_emp_level(ByVal emp_level_id As Integer) As Integer
         m_emp_command = New SqlClient.SqlCommand
@@ -743,10 +743,14 @@ Public Class clsEmployee
         With m_emp_command
             .Parameters("@Message").Direction = ParameterDirection.Output
         End With
-        If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then SQLHelper.igisqlconnection.Open()
+        Dim opened As Boolean = False
+        If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
+            SQLHelper.igisqlconnection.Open()
+            opened = True
+        End If
         m_emp_command.ExecuteNonQuery()
         fcn_Delete_emp_level = CType(m_emp_command.Parameters("@MESSAGE").Value, Integer)
-        If SQLHelper.igisqlconnection.State = ConnectionState.Open Then SQLHelper.igisqlconnection.Close()
+        If opened Then SQLHelper.igisqlconnection.Close()
         Return fcn_Delete_emp_level
     End Function
     Public Function Delete_emp(ByVal Emp_id As Integer) As Integer
