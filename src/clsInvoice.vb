@@ -177,6 +177,7 @@ Public Class clsInvoice
                     ' Only DESCRIPTION, VALUE and ENTERED_BY are sent for each line. The master id
                     ' comes from intReturn, not from the item.
                     intInvoiceDtlId = objDB.SYTANIX_INVOICE_DTL_INS_SP(intReturn, objDTLInst.DESCRIPTION, objDTLInst.VALUE, objDTLInst.ENTERED_BY, 0)
+                    If intInvoiceDtlId <= 0 Then Exit For
                 Next
 
                 If intInvoiceDtlId > 0 Then
@@ -204,7 +205,11 @@ Public Class clsInvoice
 
         Catch ex As Exception
             intReturn = -1
-            oTrans.Rollback()
+            InsertInvoice = intReturn
+            If oTrans IsNot Nothing Then oTrans.Rollback()
+        Finally
+            objDB.Connection.Close()
+            objDB.Dispose()
         End Try
 
     End Function
@@ -248,6 +253,7 @@ Public Class clsInvoice
                     Else
                         intInvoiceDtlId = objDB.SYTANIX_INVOICE_DTL_UPD_SP(objDTLInst.INVOICE_DTL_ID, objDTLInst.DESCRIPTION, objDTLInst.VALUE, 0)
                     End If
+                    If intInvoiceDtlId <= 0 Then Exit For
 
                 Next
 
@@ -270,7 +276,11 @@ Public Class clsInvoice
 
         Catch ex As Exception
             intReturn = -1
-            oTrans.Rollback()
+            UpdateInvoice = intReturn
+            If oTrans IsNot Nothing Then oTrans.Rollback()
+        Finally
+            objDB.Connection.Close()
+            objDB.Dispose()
         End Try
 
     End Function
@@ -465,6 +475,7 @@ Public Class clsInvoice
                 objInvDTL = colInv.Item(intNo)
 
                 intInvoiceDtlReturn = objDB.SYTANIX_INVOICE_DTL_DEL_SP(objInvDTL.INVOICE_DTL_ID, 0)
+                If intInvoiceDtlReturn <= 0 Then Exit For
 
             Next
 
@@ -487,7 +498,11 @@ Public Class clsInvoice
 
         Catch ex As Exception
             intInvoiceDtlReturn = -1
-            oTrans.Rollback()
+            Delete = intInvoiceDtlReturn
+            If oTrans IsNot Nothing Then oTrans.Rollback()
+        Finally
+            objDB.Connection.Close()
+            objDB.Dispose()
         End Try
 
     End Function
