@@ -869,8 +869,8 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
 
     ''' <summary>
     ''' Saves a standard tariff in one transaction: optional detail deletions, then the master row,
-    ''' then every detail row, each detail pointing at the master id. Returns that master id, or the
-    ''' master's non-positive result on failure. Errors are rolled back and rethrown.
+    ''' then every detail row, each detail pointing at the master id. Returns that master id, or a
+    ''' non-positive result on failure. Errors are rolled back and rethrown.
     ''' </summary>
     Friend Function fnSaveTeriff(ByRef dtTeriff As DataTable, Optional ByVal strDeleteIds As String = "") As Integer
 
@@ -887,6 +887,10 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             ' deletion.
             If strDeleteIds <> "" Then
                 intResultDeleteScreenTariff = Me.fnDeleteTariff(strDeleteIds)
+                If intResultDeleteScreenTariff < 0 Then
+                    SQLHelper.RollbackTransaction()
+                    Return intResultDeleteScreenTariff
+                End If
             End If
 
             ' The master result is used as the tariff id for the details, so it must be positive
@@ -900,7 +904,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             intResultTariffDtls = Me.fnSaveTariffDtls(dtTeriff, intResultTariff_M)
             If intResultTariffDtls <= 0 Then
                 SQLHelper.RollbackTransaction()
-                Return intResultTariff_M
+                Return intResultTariffDtls
             End If
 
             SQLHelper.CommitTransaction()
@@ -920,7 +924,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
         ' anywhere in the table, not necessarily from row 0.
         filteredArr = dtTeriff.Select("Tarrif_Id <> 0")
         If filteredArr.Length > 0 Then
-            intRetVal = Convert.ToInt16(filteredArr(0)("Tarrif_Id").ToString())
+            intRetVal = Convert.ToInt32(filteredArr(0)("Tarrif_Id").ToString())
         End If
         mCommand = New SqlCommand()
         mCommand.CommandType = CommandType.StoredProcedure
@@ -937,7 +941,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
         With mCommand.Parameters
 
             If intRetVal <> "0" Then
-                .Add(New SqlParameter("@M_Tarrif_Id", SqlDbType.Int)).Value = Convert.ToInt16(drprimary("Tarrif_Id").ToString())
+                .Add(New SqlParameter("@M_Tarrif_Id", SqlDbType.Int)).Value = intRetVal
             End If
 
             .Add(New SqlParameter("@M_Tarrif_Name", SqlDbType.Char)).Value = drprimary("Tarrif_Name").ToString().Trim()
@@ -1039,7 +1043,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             mCommand.Connection = SQLHelper.igisqlconnection
             With mCommand.Parameters
                 If drTeriff("Tarrif_Sp_Detl_Id").ToString() <> "0" Then
-                    .Add(New SqlParameter("@M_Tarrif_Detl_Id", SqlDbType.Int)).Value = Convert.ToInt16(drTeriff("Tarrif_Sp_Detl_Id").ToString())
+                    .Add(New SqlParameter("@M_Tarrif_Detl_Id", SqlDbType.Int)).Value = Convert.ToInt32(drTeriff("Tarrif_Sp_Detl_Id").ToString())
                 End If
                 ' Every detail is tied to the master id from fnSaveTariff_M, whatever Tarrif_Id
                 ' the row itself holds.
@@ -1325,6 +1329,10 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             SQLHelper.BeginTransaction()
             If strDeleteIds <> "" Then
                 intResultDeleteScreenTariff = Me.fnDeleteSpTariff(strDeleteIds)
+                If intResultDeleteScreenTariff < 0 Then
+                    SQLHelper.RollbackTransaction()
+                    Return intResultDeleteScreenTariff
+                End If
             End If
 
             intResultTariff_M = Me.fnSaveSpTariff_M(dtSpTeriff, Customer_Id, Program_id)
@@ -1336,7 +1344,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             intResultTariffDtls = Me.fnSaveSpTariffDtls(dtSpTeriff, intResultTariff_M)
             If intResultTariffDtls <= 0 Then
                 SQLHelper.RollbackTransaction()
-                Return intResultTariff_M
+                Return intResultTariffDtls
             End If
 
             SQLHelper.CommitTransaction()
@@ -1383,7 +1391,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
                 If intRet <> 0 Then
                     .Add(New SqlParameter("@M_Tarrif_Sp_Id", SqlDbType.Int)).Value = intRet
                 End If
-                .Add(New SqlParameter("@M_Tarrif_Id", SqlDbType.Int)).Value = Convert.ToInt16(drprimary("Tarrif_Id").ToString())
+                .Add(New SqlParameter("@M_Tarrif_Id", SqlDbType.Int)).Value = Convert.ToInt32(drprimary("Tarrif_Id").ToString())
 
                 .Add(New SqlParameter("@M_Customer_Id", SqlDbType.Int)).Value = Customer_Id
                 .Add(New SqlParameter("@M_Cust_Program_Id", SqlDbType.Int)).Value = Convert.ToInt16(Program_Id)
@@ -1494,7 +1502,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
                 mCommand.Connection = SQLHelper.igisqlconnection
                 With mCommand.Parameters
                     If drTeriff("Tarrif_Special_Detl_Id").ToString() <> "0" Then
-                        .Add(New SqlParameter("@M_Tarrif_Sp_Detl_Id", SqlDbType.Int)).Value = Convert.ToInt16(drTeriff("Tarrif_Special_Detl_Id").ToString())
+                        .Add(New SqlParameter("@M_Tarrif_Sp_Detl_Id", SqlDbType.Int)).Value = Convert.ToInt32(drTeriff("Tarrif_Special_Detl_Id").ToString())
                     End If
                     .Add(New SqlParameter("@M_Tarrif_Sp_Id", SqlDbType.Int)).Value = intRetVal
                     .Add(New SqlParameter("@M_Tarrif_Sp_Min", SqlDbType.Decimal)).Value = Convert.ToDecimal(drTeriff("Tarrif_Sp_Min").ToString())
@@ -1636,7 +1644,11 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             mCommand = Nothing
 
         Catch ex As Exception
-
+            If Not mCommand Is Nothing Then
+                mCommand.Dispose()
+                mCommand = Nothing
+            End If
+            Throw
         End Try
 
     End Function
@@ -1675,7 +1687,11 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
             mCommand = Nothing
 
         Catch ex As Exception
-
+            If Not mCommand Is Nothing Then
+                mCommand.Dispose()
+                mCommand = Nothing
+            End If
+            Throw
         End Try
 
     End Function
