@@ -79,17 +79,12 @@ Public Class clsParameters
         Dim da As SqlDataAdapter
         Dim dt As New DataTable
         Dim cmd As New SqlCommand
+        Dim sqlcon As SqlConnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
         Try
-            ' The connection string is switched to sytanixCN only when the shared connection is open.
-            ' A closed connection keeps its current string, and Fill opens and closes a closed
-            ' connection by itself.
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
-                SQLHelper.igisqlconnection.ConnectionString = ConfigurationManager.AppSettings.Item("sytanixCN").ToString
-                SQLHelper.igisqlconnection.Open()
-            End If
+            ' The names are read through a new sytanixCN connection, so the shared connection keeps
+            ' its string. Fill opens and closes the new connection by itself.
             With cmd
-                .Connection = SQLHelper.igisqlconnection
+                .Connection = sqlcon
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "COM_LOOKUP_MST_GLOBAL_GET_ALL"
 
@@ -105,8 +100,9 @@ Public Class clsParameters
             If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
                 SQLHelper.igisqlconnection.Close()
             End If
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cmd.Dispose()
+            sqlcon.Dispose()
         End Try
         Return dt
 
@@ -134,17 +130,12 @@ Public Class clsParameters
         Else
             Dim dt As New DataTable
             Dim cmd As New SqlCommand
+            Dim sqlcon As SqlConnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
             Try
-                ' The connection string is switched to sytanixCN only when the shared connection is
-                ' open. A closed connection keeps its string, and Fill opens and closes it by
-                ' itself.
-                If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                    SQLHelper.igisqlconnection.Close()
-                    SQLHelper.igisqlconnection.ConnectionString = ConfigurationManager.AppSettings.Item("sytanixCN").ToString
-                    SQLHelper.igisqlconnection.Open()
-                End If
+                ' The values are read through a new sytanixCN connection, so the shared connection
+                ' keeps its string. Fill opens and closes the new connection by itself.
                 With cmd
-                    .Connection = SQLHelper.igisqlconnection
+                    .Connection = sqlcon
                     .CommandType = CommandType.StoredProcedure
                     .CommandText = "COM_LOOKUP_VALUES_GET"
 
@@ -162,6 +153,7 @@ Public Class clsParameters
                 End If
                 da.Dispose()
                 cmd.Dispose()
+                sqlcon.Dispose()
             End Try
             Return dt
         End If
@@ -362,7 +354,7 @@ Public Class clsParameters
         m_dept_command = New SqlCommand
         m_dept_command.CommandType = CommandType.StoredProcedure
 
-        m_dept_command.Transaction = SQLHelper.Transaction
+        ' The command runs outside SQLHelper.Transaction, which belongs to the shared connection.
         ' Each call builds a new connection from the sytanixCN setting instead of using
         ' SQLHelper.igisqlconnection.
         Dim sqlcon As SqlConnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
@@ -428,33 +420,33 @@ Public Class clsParameters
 
 
         If CInt(m_dept_command.Parameters("@MESSAGE").Value) = -1 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
 
 
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) = -1 Then
 
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
 
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) < -1 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return -2
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) > 0 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
 
         Else
 
-
+            sqlcon.Close()
 
         End If
 
@@ -540,8 +532,10 @@ Public Class clsParameters
 
 
         Catch ex As Exception
-
-
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                SQLHelper.igisqlconnection.Close()
+            End If
+            Throw
 
         End Try
 
@@ -587,8 +581,10 @@ Public Class clsParameters
 
 
         Catch ex As Exception
-
-
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                SQLHelper.igisqlconnection.Close()
+            End If
+            Throw
 
         End Try
 
@@ -600,16 +596,17 @@ Public Class clsParameters
     ''' and without SQLHelper.Transaction.
     ''' </summary>
     Public Function update_parameter_global_index_real(ByVal id As Integer, ByVal order As Integer, ByVal rec_mod_count As Integer, ByVal machingname As String, ByVal modify_by As String) As Integer
+        Dim sqlcon As SqlConnection = Nothing
         Try
 
             m_dept_command = New SqlCommand
             m_dept_command.CommandType = CommandType.StoredProcedure
 
-            ' This replaces the shared SQLHelper.igisqlconnection. Later calls that use it run on
-            ' this new sytanixCN connection.
-            SQLHelper.igisqlconnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
+            ' This builds a new sytanixCN connection and leaves the shared
+            ' SQLHelper.igisqlconnection as it is.
+            sqlcon = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
 
-            m_dept_command.Connection = SQLHelper.igisqlconnection
+            m_dept_command.Connection = sqlcon
             m_dept_command.CommandText = "COM_LOOKUP_VALUES_INDEX_SP"
             With m_dept_command.Parameters
 
@@ -625,21 +622,23 @@ Public Class clsParameters
                 .Parameters("@Message").Direction = ParameterDirection.Output
 
             End With
-            If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
-                SQLHelper.igisqlconnection.Open()
+            If sqlcon.State = ConnectionState.Closed Then
+                sqlcon.Open()
             End If
             m_dept_command.ExecuteNonQuery()
 
             update_parameter_global_index_real = CInt(m_dept_command.Parameters("@MESSAGE").Value)
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
 
 
 
         Catch ex As Exception
-
-
+            If sqlcon IsNot Nothing Then
+                sqlcon.Close()
+            End If
+            Throw
 
         End Try
 
@@ -650,11 +649,11 @@ Public Class clsParameters
         m_dept_command = New SqlCommand
         m_dept_command.CommandType = CommandType.StoredProcedure
 
-        ' This replaces the shared SQLHelper.igisqlconnection. Any later call that uses it runs on
-        ' this new sytanixCN connection.
-        SQLHelper.igisqlconnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
+        ' This builds a new sytanixCN connection and leaves the shared SQLHelper.igisqlconnection
+        ' as it is.
+        Dim sqlcon As SqlConnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
 
-        m_dept_command.Connection = SQLHelper.igisqlconnection
+        m_dept_command.Connection = sqlcon
 
 
         If par_values.row_status = "Update" Then
@@ -689,8 +688,8 @@ Public Class clsParameters
                 .Parameters("@Message").Direction = ParameterDirection.Output
 
             End With
-            If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
-                SQLHelper.igisqlconnection.Open()
+            If sqlcon.State = ConnectionState.Closed Then
+                sqlcon.Open()
             End If
         Else
             With m_dept_command.Parameters
@@ -707,8 +706,8 @@ Public Class clsParameters
                 .Parameters("@Message").Direction = ParameterDirection.Output
 
             End With
-            If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
-                SQLHelper.igisqlconnection.Open()
+            If sqlcon.State = ConnectionState.Closed Then
+                sqlcon.Open()
             End If
 
         End If
@@ -717,31 +716,31 @@ Public Class clsParameters
 
         If CInt(m_dept_command.Parameters("@MESSAGE").Value) = -1 Then
 
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) = -1 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
 
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) < -1 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return -2
         ElseIf CInt(m_dept_command.Parameters("@MESSAGE").Value) > 0 Then
-            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
-                SQLHelper.igisqlconnection.Close()
+            If sqlcon.State = ConnectionState.Open Then
+                sqlcon.Close()
             End If
             Return CInt(m_dept_command.Parameters("@MESSAGE").Value)
 
 
         Else
 
-
+            sqlcon.Close()
 
         End If
 
@@ -810,8 +809,10 @@ Public Class clsParameters
         Dim values As String() = str.Split(","c)
         Dim val As String()
         Dim ret As Integer
-        ' The transaction begins before the loop, and it is committed or rolled back once for all
-        ' entries together.
+        Dim sqlcon As SqlConnection = Nothing
+        Dim sqltran As SqlTransaction = Nothing
+        ' The helper transaction begins before the loop, and it and any global transaction are
+        ' committed or rolled back once for all entries together.
         SQLHelper.BeginTransaction()
         ' Split always returns at least one element, so this test always passes. An empty s gives
         ' one empty entry with no "~" part, so val(1) throws and the method rolls back and returns
@@ -821,14 +822,18 @@ Public Class clsParameters
                 For i = 0 To values.Length - 1
                     val = values(i).Split("~"c)
                     If global_par = False Then
-                        SQLHelper.igisqlconnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
-                    Else
-                        SQLHelper.igisqlconnection = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
+                        sqlcon = SQLHelper.igisqlconnection
+                        sqltran = SQLHelper.Transaction
+                    ElseIf sqlcon Is Nothing Then
+                        sqlcon = New SqlConnection(ConfigurationManager.AppSettings.Item("sytanixCN").ToString)
+                        sqlcon.Open()
+                        sqltran = sqlcon.BeginTransaction()
                     End If
 
                     m_dept_command = New SqlCommand
                     m_dept_command.CommandType = CommandType.StoredProcedure
-                    m_dept_command.Connection = SQLHelper.igisqlconnection
+                    m_dept_command.Connection = sqlcon
+                    m_dept_command.Transaction = sqltran
                     m_dept_command.CommandText = "COM_LOOKUP_VALUES_UPDATE_STATUS_SP"
                     With m_dept_command.Parameters
 
@@ -845,19 +850,26 @@ Public Class clsParameters
                         .Parameters("@Message").Direction = ParameterDirection.Output
 
                     End With
-                    If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
-                        SQLHelper.igisqlconnection.Open()
+                    If sqlcon.State = ConnectionState.Closed Then
+                        sqlcon.Open()
                     End If
                     m_dept_command.ExecuteNonQuery()
                     ret = CInt(m_dept_command.Parameters("@MESSAGE").Value)
                 Next
                 ' The commit runs only after every entry has executed without an exception.
+                If global_par = True Then
+                    sqltran.Commit()
+                    sqlcon.Close()
+                End If
                 SQLHelper.CommitTransaction()
                 Return ret
 
             Catch ex As Exception
                 ' A failure in any entry rolls back and returns -1. That -1 cannot be told apart
                 ' from a -1 that the procedure itself returned through @MESSAGE.
+                If global_par = True AndAlso sqlcon IsNot Nothing Then
+                    sqlcon.Close()
+                End If
                 SQLHelper.RollbackTransaction()
                 Return -1
             End Try
