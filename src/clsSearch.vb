@@ -30,7 +30,7 @@ Public Class clsSearch
     End Function
 
     Friend Function getCondValues(ByVal LookUpId As Integer) As DataTable
-        Dim para(1) As IDbDataParameter
+        Dim para(0) As IDbDataParameter
         Try
             para(0) = New SqlParameter("@LOOKUP_FIELD_ID", LookUpId)
             Return SQLHelper.ExecuteDataTable(CommandType.StoredProcedure, "UDF_FIND_SCREEN_GET_SP", para)
@@ -112,7 +112,7 @@ Public Class clsSearch
             mCommand.Dispose()
             mCommand = Nothing
         Catch ex As Exception
-
+            Throw
         End Try
         Return varRecSaved
     End Function
