@@ -85,6 +85,11 @@ Public Class clsStuStatus
             ' Any failure returns -3 and skips the remaining records, while updates already run
             ' stay in the transaction.
             Update_Student_Course = -3
+        Finally
+            If m_std_command IsNot Nothing Then
+                m_std_command.Dispose()
+                m_std_command = Nothing
+            End If
         End Try
     End Function
     Public Function Update_Stu_Course_parameter(ByVal stdCourse As stustaus, ByRef m_std_command As SqlClient.SqlCommand) As Integer
