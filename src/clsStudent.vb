@@ -382,7 +382,7 @@ Public Class clsStudent
 
             If std_id <= 0 Then
                 RollbackTransaction()
-                Return Result
+                Return std_id
             End If
             ' The new id must be copied into the structure before the company history insert,
             ' because that procedure links the history row through @M_STUDENT_MST_ID. Student_Mst
@@ -977,13 +977,14 @@ Public Class clsStudent
             m_std_command.Parameters.Add(New SqlParameter("@STUDENT_MST_ID", SqlDbType.Int)).Value = studentId
             ' The caller owns the returned reader and must close it. Disposing the command below
             ' does not close the reader.
-            Sdr = m_std_command.ExecuteReader()
+            Sdr = m_std_command.ExecuteReader(CommandBehavior.CloseConnection)
             getStudentID = Sdr
             Sdr = Nothing
             m_std_command.Dispose()
             m_std_command = Nothing
         Catch ex As Exception
             ' On a query error this returns Nothing instead of throwing.
+            objConn.Close()
             Sdr = Nothing
             getStudentID = Sdr
         End Try
