@@ -512,6 +512,9 @@ Public Class clsUser
             If Not dr Is Nothing Then
                 dr.Close()
             End If
+            Return True
+        Finally
+            cn.Close()
         End Try
     End Function
     'Checking Comp-Dept Combination.
@@ -692,7 +695,7 @@ Public Class clsUser
 
             arrUser(0) = New SqlParameter("@Username", strUsername)
             arrUser(1) = New SqlParameter("@Password", strPassword)
-            arrUser(2) = New SqlParameter("@DeptId", lngComId)
+            arrUser(2) = New SqlParameter("@DeptId", lngDeptId)
             Return (SQLHelper.ExecuteDataReader(CommandType.StoredProcedure, "SEC_USER_MST_GET_SP", arrUser))
         Catch ex As Exception
             Return (Nothing)
@@ -907,7 +910,7 @@ Public Class clsUser
                     .Add(New SqlParameter("@location_id", SqlDbType.Int)).Value = mUserToDept.locationId
                     .Add(New SqlParameter("@ENTERED_BY", SqlDbType.VarChar)).Value = ModComm.FormatCharData(mUserToDept.EnteredBy)
                     .Add(New SqlParameter("@MODIFIED_BY", SqlDbType.VarChar)).Value = ModComm.FormatCharData(mUserToDept.ModifiedBy)
-                    .Add(New SqlParameter("@machine_name", SqlDbType.VarChar)).Value = ModComm.FormatCharData(mUserToDept.ModifiedBy)
+                    .Add(New SqlParameter("@machine_name", SqlDbType.VarChar)).Value = ModComm.FormatCharData(mUserToDept.MachineName)
                     .Add(New SqlParameter("@rmc", SqlDbType.Int)).Value = mUserToDept.rmc
                     .Add(New SqlParameter("@MESSAGE", SqlDbType.Int)).Value = 1
                 End With
