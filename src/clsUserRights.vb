@@ -130,9 +130,11 @@ Public Class clsUserRights
     ByVal strUserName As String, ByVal strMachineName As String) As Long
         Try
             Dim lngCount As Long
-            ' If the count lookup fails it returns 0, so Save then skips the delete and only
-            ' inserts.
+            ' If the count lookup fails it returns -1, and Save stops before changing any rows.
             lngCount = GetUserRoleActionCount(lngRoleId, lngModuleId, strScreenType)
+            If lngCount < 0 Then
+                Return -1
+            End If
             If lngCount > 0 Then
                 ' The delete and the inserts below share this one transaction, so the old
                 ' assignments are only removed if the new ones are saved too.
@@ -205,14 +207,21 @@ Public Class clsUserRights
                     .Parameters("@MESSAGE").Direction = ParameterDirection.Output
                 End With
                 mCommand.ExecuteNonQuery()
-                ' Each pass overwrites the result, so after the loop this holds the value from the
-                ' last row only.
+                ' Each pass overwrites the result; a negative value is returned at once, so after
+                ' the loop this holds the value from the last row.
                 InsertUserRoleAction = mCommand.Parameters("@MESSAGE").Value
                 mCommand.Dispose()
                 mCommand = Nothing
+                If InsertUserRoleAction < 0 Then
+                    Return InsertUserRoleAction
+                End If
             Next
             Return InsertUserRoleAction
         Catch ex As Exception
+            If mCommand IsNot Nothing Then
+                mCommand.Dispose()
+                mCommand = Nothing
+            End If
             Return -1
         End Try
     End Function
@@ -262,10 +271,10 @@ Public Class clsUserRights
             arrParam(1) = New SqlParameter("@ScreenType", strScreenType)
             arrParam(2) = New SqlParameter("@UserRoleId", lngUserRoleId)
             ' The scalar result is converted to Long. An exception, including a failed conversion,
-            ' is reported as 0.
+            ' is reported as -1.
             Return CType(SQLHelper.ExecuteScalar(CommandType.StoredProcedure, "SEC_USER_ROLE_ACTION_COUNT_SP", arrParam), Long)
         Catch ex As Exception
-            Return 0
+            Return -1
         End Try
     End Function
     '******************************************************************************************************
