@@ -300,6 +300,8 @@ Public Class clsUserRole
                        ' already inserted stay in the shared transaction, and the caller decides
                        ' whether to roll back.
                        If InsertUserToUserRole <= 0 Then
+                           .Dispose()
+                           mCommand = Nothing
                            Return InsertUserToUserRole
                        End If
                        .Dispose()
@@ -389,6 +391,11 @@ Public Class clsUserRole
            ' are whatever the procedure gives for those values.
            sqlDataReader = Me.GetUserRole()
            CheckUnique = False
+           ' When the roles cannot be read, the name is treated as taken.
+           If sqlDataReader Is Nothing Then
+               Return True
+           End If
+           Try
            ' This returns True when some other role already uses the name, meaning the name is
            ' taken. For example, when editing role 7 named "Admin", row 7 is skipped and a row 3
            ' named "admin" returns True.
@@ -411,8 +418,10 @@ Public Class clsUserRole
                    End If
                End If
            Loop
+           Finally
            ' The reader is closed on both paths out of the loop, including the early Exit Do.
            sqlDataReader.Close()
+           End Try
            Return CheckUnique
        End Function
        '*************************************************************************************************
