@@ -171,10 +171,13 @@ Public Class clsdepartment
                     End If
                     m_dept_command.ExecuteNonQuery()
                     ' Each row overwrites the result, so only the last row's message reaches the
-                    ' caller. An earlier failure is hidden if a later row succeeds.
+                    ' caller. A refused row stops the loop and its message is returned.
                     Insert_update_email = CInt(m_dept_command.Parameters("@MESSAGE").Value)
                     m_dept_command.Dispose()
                     m_dept_command = Nothing
+                    If Insert_update_email <= 0 Then
+                        Exit Function
+                    End If
                 Else
                     Insert_update_email = -2
                     Exit Function
@@ -341,8 +344,11 @@ Public Class clsdepartment
         Try
             m_dept_command = New SqlCommand
             m_dept_command.CommandType = CommandType.StoredProcedure
-            SQLHelper.OpenConnection()
+            If status = True Then SQLHelper.OpenConnection()
             m_dept_command.Connection = SQLHelper.igisqlconnection
+            If status = False Then
+                m_dept_command.Transaction = SQLHelper.Transaction
+            End If
             m_dept_command.CommandText = "COM_DEPARTMENT_MST_CHECK_STATUS"
             With m_dept_command.Parameters
                 .Add(New SqlParameter("@Dept_Mst_Id ", dept_class.dept_id))
@@ -389,6 +395,7 @@ Public Class clsdepartment
         m_dept_command.CommandType = CommandType.StoredProcedure
         m_dept_command.CommandText = "COM_DEPARTMENT_MST_UPDATE_STATUS"
         m_dept_command.Connection = SQLHelper.igisqlconnection
+        m_dept_command.Transaction = SQLHelper.Transaction
         With m_dept_command.Parameters
             .Add(New SqlParameter("@Dept_Mst_Id ", dept_class.dept_id))
             .Add(New SqlParameter("@default_flg ", dept_class.dept_default_flag))
@@ -416,6 +423,7 @@ Public Class clsdepartment
         ' open and close its own connection.
         dept_class.dept_id = 0
         dept_class.dept_loc_id = loc_id
+        dept_class.dept_order = dep_roder
         check_status = check_dept_order_status(dept_class, True)
     End Function
     Public Function delete_email(ByVal mul_ids As String) As Integer
@@ -433,7 +441,16 @@ Public Class clsdepartment
         If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
             SQLHelper.igisqlconnection.Open()
         End If
-        m_dept_command.ExecuteNonQuery()
+        Try
+            m_dept_command.ExecuteNonQuery()
+        Catch ex As Exception
+            m_dept_command.Dispose()
+            m_dept_command = Nothing
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                SQLHelper.igisqlconnection.Close()
+            End If
+            Throw
+        End Try
         ' Every negative message collapses to -1. Zero and positive values pass through.
         If CInt(m_dept_command.Parameters("@MESSAGE").Value) < 0 Then
             m_dept_command.Dispose()
@@ -463,7 +480,16 @@ Public Class clsdepartment
         If SQLHelper.igisqlconnection.State = ConnectionState.Closed Then
             SQLHelper.igisqlconnection.Open()
         End If
-        m_dept_command.ExecuteNonQuery()
+        Try
+            m_dept_command.ExecuteNonQuery()
+        Catch ex As Exception
+            m_dept_command.Dispose()
+            m_dept_command = Nothing
+            If SQLHelper.igisqlconnection.State = ConnectionState.Open Then
+                SQLHelper.igisqlconnection.Close()
+            End If
+            Throw
+        End Try
         If CInt(m_dept_command.Parameters("@MESSAGE").Value) < 0 Then
             ' -2 is passed through apart from other negatives, which all become -1, so callers can
             ' tell the two cases apart.
