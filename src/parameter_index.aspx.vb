@@ -81,7 +81,7 @@ Partial Public Class parameter_index
         Dim ids = HiddenField1.Value
         Dim qs() As String
         Dim m_id As String
-        qs = ids.Split(",")
+        qs = ids.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         If Request.Item("page").ToString = "1" Then
             Page.Title = "Parameter Index"
             For countx As Integer = 0 To qs.Length - 1
