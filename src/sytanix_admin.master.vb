@@ -26,7 +26,7 @@ Partial Public Class SYTANIXAdmin
     End Sub
 
     Private Sub CreateMenu()
-        Dim dtrSysFunction As SqlDataReader
+        Dim dtrSysFunction As SqlDataReader = Nothing
         Dim strUserRole As String
         Dim y As Integer = 0
         Dim Counter As Integer
@@ -282,9 +282,11 @@ Partial Public Class SYTANIXAdmin
             dtrSysFunction = Nothing
             Exit Sub
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         Finally
-
+            If dtrSysFunction IsNot Nothing AndAlso Not dtrSysFunction.IsClosed Then
+                dtrSysFunction.Close()
+            End If
         End Try
 
     End Sub
