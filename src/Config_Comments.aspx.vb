@@ -80,6 +80,7 @@ Partial Public Class Config_Comments
         dr = objComm.GetUserActionRights(5200, Session("UserRoleId"))
         If dr.HasRows = False Then
             ' A role with no rights rows for 5200 is sent away from this page.
+            dr.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While (dr.Read())

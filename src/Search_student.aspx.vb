@@ -254,6 +254,7 @@ Public Class Search_student
         dr = clsCommon.GetUserActionRights(2100, Session("UserRoleId"))
 
         If dr.HasRows = False Then
+            dr.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While (dr.Read)

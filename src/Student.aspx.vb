@@ -1392,6 +1392,7 @@ Public Class Student
         Dim mst As New clsCommon
         dtl = mst.GetUserActionRights(ModComm.ScreenId.Student, Session("UserRoleId"))
         If Not dtl.HasRows Then
+            dtl.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While dtl.Read()

@@ -660,6 +660,7 @@ Public Class User
         Dim drdScreenAction As SqlDataReader
         drdScreenAction = objCommon.GetUserActionRights(CLng(6200), Session("UserRoleId"))
         If Not drdScreenAction.HasRows() Then
+            drdScreenAction.Close()
             Response.Redirect("HomePG.aspx")
         Else
             While drdScreenAction.Read
