@@ -96,7 +96,9 @@ Partial Class Course_schedule
 
             ModComm.fncFillDropDownListWithDt(ddl_sch, dt, "SCHOOL_LOC", "SCH_MST_ID", "")
 
-            ddl_sch.SelectedValue = ddl_sch.Items(1).Value
+            If ddl_sch.Items.Count > 1 Then
+                ddl_sch.SelectedValue = ddl_sch.Items(1).Value
+            End If
             ddl_sch_SelectedIndexChanged(Nothing, Nothing)
         End If
         Dim dt_cur As New DataTable()

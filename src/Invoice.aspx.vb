@@ -289,7 +289,9 @@ Public Class Invoice
             dv.RowFilter = "SCH_MST_ID in(" & strSchool & ")"
             Dim dt1 As DataTable = dv.ToTable
             fncFillDropDownListWithDt(ddl_Sch, dt1, "SCHOOL_LOC", "SCH_MST_ID", "")
-            ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+            If ddl_Sch.Items.Count > 1 Then
+                ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+            End If
         End If
     End Sub
 

@@ -33,8 +33,10 @@ Public Class MisInvoice
                 Dv.RowFilter = "SCH_MST_ID in(" + strSchool + ")"
                 Dim dtSch As DataTable = Dv.ToTable()
                 fncFillDropDownListWithDt(ddl_Sch, dtSch, "SCHOOL_LOC", "SCH_MST_ID", "")
-                ' Preselects the second item, so the list must hold at least two items.
-                ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+                ' Preselects the second item, the first school, when the list holds one.
+                If ddl_Sch.Items.Count > 1 Then
+                    ddl_Sch.SelectedValue = ddl_Sch.Items(1).Value
+                End If
             End If
         End If
     End Sub

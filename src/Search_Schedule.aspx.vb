@@ -84,7 +84,9 @@ Public Class Search_Schedule
             dtSchool = dv1.ToTable
             fncFillDropDownListWithDt(ddlschool, dtSchool, "SCHOOL_LOC", "SCH_MST_ID", "")
 
-            ddlschool.SelectedValue = ddlschool.Items(1).Value
+            If ddlschool.Items.Count > 1 Then
+                ddlschool.SelectedValue = ddlschool.Items(1).Value
+            End If
             ddlschool_SelectedIndexChanged(Nothing, Nothing)
         End If
     End Sub

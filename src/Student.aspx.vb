@@ -1065,7 +1065,9 @@ Public Class Student
                 dv_sch.Sort = "SCHOOL_LOC asc"
                 sch_Dt = dv_sch.ToTable
                 fncFillDropDownListWithDt(drpAccreditedAt, sch_Dt, "SCHOOL_LOC", "SCH_MST_ID", "")
-                drpAccreditedAt.SelectedValue = drpAccreditedAt.Items(1).Value
+                If drpAccreditedAt.Items.Count > 1 Then
+                    drpAccreditedAt.SelectedValue = drpAccreditedAt.Items(1).Value
+                End If
             End If
 
 
