@@ -143,6 +143,10 @@ Public Class CourseSchoolTests
         Dim b = Open("Course_schedule.aspx")
         b.Post(P & "ddlCourse", "", P & "ddlCourse", id.ToString())
         Dim row = P & "grvStudentCourse$ctl02$"
+        b.Post("", "", row & "txtFrDate", "01/10/2025", row & "txtToDate", "03/10/2025", row & "chkDelete", "on", P & "btnSubmit", "Save")
+        Assert.Equal(0L, CLng(Db.Scalar("select count(*) from com_course_schedule_mst_t where course_mst_id = @i", "i", id)))
+        b = Open("Course_schedule.aspx")
+        b.Post(P & "ddlCourse", "", P & "ddlCourse", id.ToString())
         b.Post("", "", row & "txtFrDate", "01/10/2025", row & "txtToDate", "03/10/2025", row & "txtHours", "09:00", row & "txtHourEnd", "17:00",
                row & "txtDuration", "3", row & "dur", "rdDay", row & "hf", "rdHalf", P & "btnSubmit", "Save")
         Assert.Contains("Data Saved Successfully", b.Html)
@@ -196,6 +200,9 @@ Public Class CourseSchoolTests
         Assert.True(b.Html.IndexOf(">14/03/2025<") < b.Html.IndexOf(">11/04/2025<"))
         b.Post(P & "gvCourse", "Sort$END_DATE")
         Assert.True(b.Html.IndexOf(">11/04/2025<") < b.Html.IndexOf(">14/03/2025<"))
+        b.Post(P & "gvCourse", "Sort$END_DATE")
+        b.Get("Search_Schedule.aspx?query=y")
+        Assert.True(b.Html.IndexOf(">14/03/2025<") < b.Html.IndexOf(">11/04/2025<"))
     End Sub
 
     <Fact> Sub SearchSchedule_PageAndReturn()
@@ -228,6 +235,7 @@ Public Class CourseSchoolTests
         Assert.Equal("KBC Bank", Value(b.Html, "txtBName"))
         Assert.Equal("BNP Paribas Fortis", Value(b.Html, "txt2BName"))
         Assert.Equal("BE71096123456769", Value(b.Html, "txt2BIAN"))
+        Assert.Contains("id=""ctl00_ContentPlaceHolder1_Btn_New""", b.Html)
     End Sub
 
     <Fact> Sub School_CountryFillsPhoneCode()

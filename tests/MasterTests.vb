@@ -66,6 +66,11 @@ Public Class MasterTests
         b.Post("", "", RowOf(b.Html, "gvCurrency", name) & "chk_row", "on", P & "btnDelete", "Delete")
         Assert.Contains("Currency is being used cannot Delete", b.Html)
         Assert.Equal(1L, Db.Scalar("select count(*) from com_currency_mst_t where currency_name = @n", "n", name))
+        Db.Scalar("insert into com_currency_mst_t (location_mst_id, currency_name) values (1, @n)", "n", name & "z")
+        b.Get("Currency.aspx")
+        b.Post("", "", RowOf(b.Html, "gvCurrency", name) & "chk_row", "on", RowOf(b.Html, "gvCurrency", name & "z") & "chk_row", "on", P & "btnDelete", "Delete")
+        Assert.Contains("Currency is being used cannot Delete", b.Html)
+        Assert.Equal(0L, Db.Scalar("select count(*) from com_currency_mst_t where currency_name = @n", "n", name & "z"))
     End Sub
 
     <Fact> Sub Currency_NoRights_GoesHome()
