@@ -94,7 +94,7 @@ Public Class Search_Schedule
 
 #Region " Search"
     Private Sub btnCouSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCouSearch.Click
-        Call a("", "")
+        Call SearchSchedules("", "")
         Dim intCourseMstId As Integer
         Dim dtblSearchResults As DataTable = New DataTable
         Dim strlogs As String = ""
@@ -173,7 +173,7 @@ Public Class Search_Schedule
 
             End If
         End If
-        Call a(e.SortExpression, newSortOrder)
+        Call SearchSchedules(e.SortExpression, newSortOrder)
     End Sub
 #End Region
 
@@ -215,7 +215,7 @@ Public Class Search_Schedule
 
 #End Region
 
-    Public Sub a(ByVal sortExp As String, ByVal sortDir As String)
+    Public Sub SearchSchedules(ByVal sortExp As String, ByVal sortDir As String)
         Dim CouschView As DataView
         Dim intCourseMstId As Integer = 0
         Dim intLocId As Integer = 0
@@ -360,7 +360,7 @@ Public Class Search_Schedule
 
             End If
         Next
-        Call a(ViewState("Sort_expre").ToString(), sortOrder)
+        Call SearchSchedules(ViewState("Sort_expre").ToString(), sortOrder)
         If result = 0 Then
             ScriptManager.RegisterClientScriptBlock(Page, Page.GetType(), "Msg", "cntrl=pref_id + 'txtCity';ShowMsgBox('Select Course Schedule');", True)
         Else
