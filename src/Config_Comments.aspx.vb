@@ -77,7 +77,7 @@ Partial Public Class Config_Comments
         btnReset.Visible = False
         objComm = New clsCommon
         Dim dr As SqlDataReader
-        dr = objComm.GetUserActionRights(5200, Session("UserRoleId"))
+        dr = objComm.GetUserActionRights(ModComm.ScreenId.ConfigComments, Session("UserRoleId"))
         If dr.HasRows = False Then
             ' A role with no rights rows for 5200 is sent away from this page.
             dr.Close()

@@ -122,7 +122,7 @@ Public Class Course : Inherits System.Web.UI.Page
             If Not IsDBNull(dtr_course("sch_id")) Then
                 ddl_Sch.SelectedValue = dtr_course("sch_id")
             End If
-            If Not Session("UserRoleId").ToString.Contains(39) Then
+            If Not Session("UserRoleId").ToString.Contains(ModComm.UserRole.Superuser) Then
                 ddl_Sch.Enabled = False
             End If
             If Not IsDBNull(dtr_course("Currency")) And Not dtr_course("Currency").ToString().Equals("0") Then
@@ -337,7 +337,7 @@ Public Class Course : Inherits System.Web.UI.Page
 
         objCommon = New clsCommon()
         Dim dtAction As SqlDataReader
-        dtAction = objCommon.GetUserActionRights(1600, Session("UserRoleId"))
+        dtAction = objCommon.GetUserActionRights(ModComm.ScreenId.Course, Session("UserRoleId"))
 
         While dtAction.Read()
 

@@ -50,7 +50,7 @@ Partial Class Course_schedule
         btnReset.Visible = False
         objCommon = New clsCommon
         Dim dtr As SqlDataReader
-        dtr = objCommon.GetUserActionRights(2200, Session("UserRoleId"))
+        dtr = objCommon.GetUserActionRights(ModComm.ScreenId.CourseSchedule, Session("UserRoleId"))
         While dtr.Read
             If dtr.Item("Action_Id") = Action.ActionInsert Then
                 btnSubmit.Visible = True

@@ -48,7 +48,7 @@ Partial Public Class Currency
         btnReset.Visible = False
         btnDelete.Visible = False
         btnNew.Visible = False
-        Dim dtReader As SqlDataReader = objCommon.GetUserActionRights(1700, Session("UserRoleId"))
+        Dim dtReader As SqlDataReader = objCommon.GetUserActionRights(ModComm.ScreenId.CurrencyMaster, Session("UserRoleId"))
         If dtReader.HasRows = False Then
             dtReader.Close()
             Response.Redirect("HomePG.aspx")

@@ -43,7 +43,7 @@ Public Class Diamond_Picture
         btn_submit.Visible = False
         btnReset.Visible = False
         Dim objDr As SqlDataReader
-        objDr = objCommon.GetUserActionRights(2910, Session("UserRoleId"))
+        objDr = objCommon.GetUserActionRights(ModComm.ScreenId.DiamondPicture, Session("UserRoleId"))
         While objDr.Read
             If objDr("Action_Id") = Action.ActionInsert And ViewState("Diamond_Picture_Mst_Id") = 0 Then
                 btn_submit.Visible = True

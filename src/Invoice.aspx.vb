@@ -225,7 +225,7 @@ Public Class Invoice
         btnDelete.Visible = False
         btnReset.Visible = False
         objCommon = New clsCommon
-        Dim dtrActions As System.Data.SqlClient.SqlDataReader = objCommon.GetUserActionRights(2500, CStr(Session("UserRoleId")))
+        Dim dtrActions As System.Data.SqlClient.SqlDataReader = objCommon.GetUserActionRights(ModComm.ScreenId.Invoice, CStr(Session("UserRoleId")))
 
         While dtrActions.Read
 

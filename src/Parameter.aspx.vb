@@ -314,9 +314,9 @@ Partial Public Class Parameter
         btn_index.Visible = False
         Dim dr As SqlDataReader
         If Request("srvr").ToString() = "Y" Then
-            dr = objCommon.GetUserActionRights(1410, Session("UserRoleId"))
+            dr = objCommon.GetUserActionRights(ModComm.ScreenId.parameter_global, Session("UserRoleId"))
         Else
-            dr = objCommon.GetUserActionRights(1400, Session("UserRoleId"))
+            dr = objCommon.GetUserActionRights(ModComm.ScreenId.Parameter, Session("UserRoleId"))
         End If
 
         While dr.Read

@@ -377,7 +377,7 @@ Public Class SYTANIX_School
         btn_reset.Visible = False
 
         Me.clsCommon = New clsCommon()
-        Dim dtrAction As SqlDataReader = Me.clsCommon.GetUserActionRights(2300, CStr(Session("UserRoleId")))
+        Dim dtrAction As SqlDataReader = Me.clsCommon.GetUserActionRights(ModComm.ScreenId.school, CStr(Session("UserRoleId")))
         While dtrAction.Read
             If dtrAction("Action_Id") = Action.ActionInsert Then
                 access = 1

@@ -77,7 +77,7 @@ Partial Class Search_Invoice
         Else
             Cto = txtTo.Text
         End If
-        If Not Session("UserRoleId").ToString().Contains(CStr(39)) Then
+        If Not Session("UserRoleId").ToString().Contains(CStr(ModComm.UserRole.Superuser)) Then
             school = Replace(CStr(Session("SCHOOL")), "_", ",")
         Else
             school = "0"
@@ -106,7 +106,7 @@ Partial Class Search_Invoice
     Public Function get_query() As String
         Dim str_query As String = "SELECT INV.INVOICE_MST_ID,INV.INVOICE_REF_NO,INV.STUDENT_ID,SM.FIRST_NAME+' '+LAST_NAME AS STUDENT_NAME,INV.AMOUNT,INV.TOTAL_AMOUNT,INV.BALANCE_AMOUNT,CONVERT(VARCHAR,INV.INVOICE_DATE,103) AS INVOICE_DATE,case when CONVERT(VARCHAR,INV.INVOICE_DUE_DATE,103)<>'11/11/1900' then CONVERT(VARCHAR,INV.INVOICE_DUE_DATE,103)end AS INVOICE_DUE_DATE,INV.PAID_FLAG,INV.ENTERED_ON FROM SYTANIX_INVOICE_MST_T INV LEFT OUTER JOIN COM_STUDENT_MST_T SM ON INV.STUDENT_ID = SM.STUDENT_MST_ID where 1=1 "
         Dim school As String
-        If Not Session("UserRoleId").ToString().Contains(CStr(39)) Then
+        If Not Session("UserRoleId").ToString().Contains(CStr(ModComm.UserRole.Superuser)) Then
             school = Replace(CStr(Session("SCHOOL")), "_", ",")
             str_query += " AND INV.SCHOOL_MST_ID in ( " + school.ToString() + ")"
         Else

@@ -188,7 +188,7 @@ Public Class Search_Schedule
 
         Dim sdrActionRights As SqlDataReader = Nothing
 
-        sdrActionRights = objCommon.GetUserActionRights(2200, CStr(Session("UserRoleId")))
+        sdrActionRights = objCommon.GetUserActionRights(ModComm.ScreenId.CourseSchedule, CStr(Session("UserRoleId")))
 
         If Not sdrActionRights.HasRows Then
             sdrActionRights.Close()
@@ -335,7 +335,7 @@ Public Class Search_Schedule
     Private Sub btnHidDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHidDelete.Click
         Dim result As Integer = 0
         Dim canDelete As Boolean = False
-        Dim sdrDeleteRights As SqlDataReader = objCommon.GetUserActionRights(2200, CStr(Session("UserRoleId")))
+        Dim sdrDeleteRights As SqlDataReader = objCommon.GetUserActionRights(ModComm.ScreenId.CourseSchedule, CStr(Session("UserRoleId")))
         While sdrDeleteRights.Read
             If sdrDeleteRights.Item("Action_Id") = CALRIVEX.ModComm.Action.ActionDelete Then
                 canDelete = True

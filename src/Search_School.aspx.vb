@@ -108,7 +108,7 @@ Public Class Search_School
         btnReset.Visible = False
         Dim Obj_clsCommon As New clsCommon
         Dim reader As SqlDataReader
-        reader = Obj_clsCommon.GetUserActionRights(2300L, Session("UserRoleId"))
+        reader = Obj_clsCommon.GetUserActionRights(ModComm.ScreenId.school, Session("UserRoleId"))
         Try
         'If the role of looged in user is not defined, redirect to homepage
         If reader.HasRows = False Then

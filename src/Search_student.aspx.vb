@@ -251,7 +251,7 @@ Public Class Search_student
         'Get User Rights
         Dim dr As SqlClient.SqlDataReader
         Dim clsCommon As New clsCommon
-        dr = clsCommon.GetUserActionRights(2100, Session("UserRoleId"))
+        dr = clsCommon.GetUserActionRights(ModComm.ScreenId.Student, Session("UserRoleId"))
 
         If dr.HasRows = False Then
             dr.Close()

@@ -1089,7 +1089,7 @@ Public Class Student
                 drpAccreditedAt.Enabled = True
                 drpAccreditedAt.SelectedValue = CInt(DataBinder.Eval(e.Row.DataItem, "SCH_ID"))
 
-                If Not Session("UserRoleId").ToString().Contains(39) Then
+                If Not Session("UserRoleId").ToString().Contains(ModComm.UserRole.Superuser) Then
                     drpAccreditedAt.Enabled = False
                 End If
 

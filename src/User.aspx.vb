@@ -658,7 +658,7 @@ Public Class User
         btnDelete.Visible = False
 
         Dim drdScreenAction As SqlDataReader
-        drdScreenAction = objCommon.GetUserActionRights(CLng(6200), Session("UserRoleId"))
+        drdScreenAction = objCommon.GetUserActionRights(ModComm.ScreenId.User, Session("UserRoleId"))
         If Not drdScreenAction.HasRows() Then
             drdScreenAction.Close()
             Response.Redirect("HomePG.aspx")

@@ -61,7 +61,7 @@ Public Class User_Group
         btnDelete.Visible = False
         canDelete = False
         Dim drActions As SqlClient.SqlDataReader
-        drActions = objCommon.GetUserActionRights(6100, Session("UserRoleId"))
+        drActions = objCommon.GetUserActionRights(ModComm.ScreenId.UserGroup, Session("UserRoleId"))
         If Not drActions.HasRows Then
             drActions.Close()
             Response.Redirect("HomePG.aspx")
