@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Login.2.aspx.vb" Inherits="CALRIVEX.LoginClient" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="LoginClient.aspx.vb" Inherits="CALRIVEX.LoginClient" %>
 <!DOCTYPE html>
 <html>
 <head runat="server"><title>Student Login</title></head>
