@@ -3,14 +3,27 @@ Imports System.Data
 Imports System.Data.SqlClient
 
 ''' <summary>
-''' Every member is Shared, so the connections, the command and the pending transaction are one set
-''' for the whole process and are common to every caller and request.
+''' Every member is Shared, but the connections, the command and the pending transaction are held
+''' per thread, so each request works on its own set and no request joins another's transaction.
 ''' </summary>
 Public NotInheritable Class SQLHelper
 
-    Private Shared igisqlcommand As SqlClient.SqlCommand
-    Public Shared igisqlconnection As SqlClient.SqlConnection
-    Public Shared igisqlOldconnection As SqlClient.SqlConnection
+    <ThreadStatic> Private Shared igisqlcommand As SqlClient.SqlCommand
+    <ThreadStatic> Private Shared _igisqlconnection As SqlClient.SqlConnection
+    <ThreadStatic> Public Shared igisqlOldconnection As SqlClient.SqlConnection
+
+    ''' <summary>
+    ''' A thread that has not opened one yet gets a closed sytanixCN connection.
+    ''' </summary>
+    Public Shared Property igisqlconnection() As SqlClient.SqlConnection
+        Get
+            If _igisqlconnection Is Nothing Then _igisqlconnection = New SqlConnection(ConfigurationManager.AppSettings("sytanixCN").ToString())
+            Return _igisqlconnection
+        End Get
+        Set(value As SqlClient.SqlConnection)
+            _igisqlconnection = value
+        End Set
+    End Property
 
     Private paramstr As Text.StringBuilder
     Private msxadapter As SqlClient.SqlDataAdapter
@@ -20,7 +33,7 @@ Public NotInheritable Class SQLHelper
     ''' Set only by BeginTransaction and cleared only by a successful Commit or Rollback, so at most
     ''' one transaction is pending at a time.
     ''' </summary>
-    Private Shared _Transaction As SqlClient.SqlTransaction = Nothing
+    <ThreadStatic> Private Shared _Transaction As SqlClient.SqlTransaction
 
     Public Shared Property Transaction() As SqlClient.SqlTransaction
         Get
