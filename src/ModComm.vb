@@ -26,7 +26,7 @@ Public Module ModComm
     Private IV() As Byte = {&H37, &H67, &HF6, &H4F, &H24, &H63, &HA7, &H3}
 
     Private lbtVector() As Byte = New Byte() {&HF0, &H3, &H2D, &H1D, &H0, &H4C, &HAD, &H3B}
-    Private lscryptoKey As String = "CHANGE_ME_CRYPTO_KEY"
+    Private lscryptoKey As String = ConfigurationManager.AppSettings("CryptoKey")
 
 
     Public Location As Int32 = ConfigurationManager.AppSettings("location")
@@ -527,11 +527,11 @@ Public Module ModComm
             Case 12
                 Return "L.NAT"
             Case 13
-                Return "LF"
-            Case 14
                 Return "LONG"
-            Case 15
+            Case 14
                 Return "LONG FAC"
+            Case 15
+                Return "NONE"
             Case 16
                 Return "EXT.TN"
             Case 17
@@ -976,7 +976,7 @@ Public Module ModComm
     End Enum
     Public Function EncryptURL(ByVal stringToEncrypt As String) As String
 
-        Dim SEncryptionKey As String = "CHANGE_ME_URL_KEY"
+        Dim SEncryptionKey As String = ConfigurationManager.AppSettings("URLEncryptionKey")
         Dim DES As DESCryptoServiceProvider
         Dim inputByteArray As Byte()
 
