@@ -250,7 +250,7 @@ Public Class User
         Dim colUsers As New Collection
 
         objUserDtl.UserLoginName = Trim(txtLoginName.Text)
-        Dim encryptedPass As String = ModComm.Encrypt(hidPassword.Value)
+        Dim encryptedPass As String = If(hidPassword.Value = "", Session("USER_LOGIN_PASSWORD" & lblUserID.Text), ModComm.Encrypt(hidPassword.Value))
         objUserDtl.UserLoginPassword = Trim(encryptedPass)
 
         If lblUserID.Text <> "" Then
@@ -300,7 +300,7 @@ Public Class User
             While dtrUser.Read
                 txtLoginName.Text = dtrUser("USER_LOGIN_NAME")
                 txtPassword.Text = ModComm.Decrypt(dtrUser("USER_LOGIN_PASSWORD"))
-                hidPassword.Value = ModComm.Decrypt(dtrUser("USER_LOGIN_PASSWORD"))
+                Session("USER_LOGIN_PASSWORD" & lngId) = dtrUser("USER_LOGIN_PASSWORD")
                 lblUserID.Text = lngId
                 ddlStatus.SelectedValue = dtrUser("USER_STATUS_TYPE_ID")
                 If CStr(dtrUser("DEFAULT_SCREEN")) <> "0" Then
