@@ -883,7 +883,7 @@ Public Class Invoice
             ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "Msg", "ShowMsgBoxOnSuccess('EMail Sent successfully','Invoice.aspx');", True)
 
         Catch ex As Exception
-
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "Msg", "ShowMsgBox('EMail Sending Failed');", True)
         End Try
     End Sub
 

@@ -172,6 +172,8 @@ Public Class InvoiceTests
         Assert.Equal("SYTANIX INVOICE FOR " & sc.Name & " Test", Val(html, "txtSubject"))
         html = b.Post("", "", P & "btnEMailSend", "Send")
         Assert.Contains("ShowMsgBoxOnSuccess('EMail Sent successfully','Invoice.aspx');", html)
+        html = b.Post("", "", P & "txtEMailTo", "no address", P & "btnEMailSend", "Send")
+        Assert.Contains("ShowMsgBox('EMail Sending Failed');", html)
         Dim root = New DirectoryInfo(AppContext.BaseDirectory)
         While Not File.Exists(Path.Combine(root.FullName, "run.sh")) : root = root.Parent : End While
         Dim mail = Directory.GetFiles(Path.Combine(root.FullName, "run", "mail", "new")).Select(AddressOf File.ReadAllText).Single(Function(m) m.Contains("To: " & sc.Name & "@example.com"))
