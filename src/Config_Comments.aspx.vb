@@ -188,8 +188,8 @@ Partial Public Class Config_Comments
         txtCom2.Text = ""
         txtCom3.Text = ""
         txtCom4.Text = ""
-        ' Both a null result and an empty table clear the grid and the selected id, so the next
-        ' submit inserts.
+        ' Every result clears the selected id, so the next submit inserts. A null result and an
+        ' empty table also clear the grid.
         If Dt Is Nothing Then
             gvConfgComm.DataSource = Nothing
             gvConfgComm.DataBind()
@@ -202,6 +202,7 @@ Partial Public Class Config_Comments
             gvConfgComm.DataSource = Dt
             gvConfgComm.DataBind()
             btnDelete.Enabled = True
+            hidConfgComm_Id.Value = ""
         Else
             gvConfgComm.DataSource = Nothing
             gvConfgComm.DataBind()

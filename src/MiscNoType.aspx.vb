@@ -159,6 +159,7 @@ Partial Public Class MiscNoType
             CType(mics_grid.Rows(i).FindControl("grid_required_check"), CheckBox).Checked = False
             CType(mics_grid.Rows(i).FindControl("chk_exp_date"), CheckBox).Checked = False
             CType(mics_grid.Rows(i).FindControl("hid_modify_count"), HiddenField).Value = 0
+            CType(mics_grid.Rows(i).FindControl("Hid_insert_status"), HiddenField).Value = ""
         Next
         If dt_mics_screens_details.Tables(0).Rows.Count > 0 Then
 

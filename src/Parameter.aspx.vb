@@ -543,6 +543,8 @@ Partial Public Class Parameter
                 Dim group_count As Integer = parameter_class.Get_Group_id(CType(arrStr(0), Integer), True)
 
                 If Not group_count = 0 Then
+                    Dim grp_dt As DataTable = parameter_class.get_lookup_id(group_count, True)
+                    If grp_dt.Rows.Count > 0 Then fncFillDropDownListWithDt(ddl_groupe, grp_dt, "Lookup_Name", "Lookup_Id", "")
 
                     If ddl_groupe.Items.Count > 0 Then
                         SetActions()
@@ -617,6 +619,7 @@ Partial Public Class Parameter
 
                         If Not group_count = 0 Then
                             Dim grp_dt As DataTable = parameter_class.get_lookup_id(CType(group_count, Integer), False)
+                            If grp_dt.Rows.Count > 0 Then fncFillDropDownListWithDt(ddl_groupe, grp_dt, "Lookup_Name", "Lookup_Id", "")
 
                             If ddl_groupe.Items.Count > 0 Then
 
@@ -864,6 +867,7 @@ Partial Public Class Parameter
             End If
 
         Next
+        If err_count > 0 Then Return -2
         Return update_Status
 
     End Function

@@ -120,6 +120,8 @@ Public Class MasterTests
     <Fact> Sub Comments_Add()
         Dim name = "Com" & NewId()
         Dim b = Open("Config_Comments.aspx")
+        CommentType(b, 10)
+        b.Post(P & "gvConfgComm", "Select$" & RowIndex(b.Html, "Reminder"))
         CommentType(b, 11)
         b.Post("", "", P & "txtName", name, P & "txtCom1", "First line", P & "txtCom2", "Second line", P & "btnSubmit", "Save")
         Assert.Contains("Data Saved Successfully", b.Html)
@@ -294,6 +296,16 @@ Public Class MasterTests
         Assert.Contains("disabled", Regex.Match(b.Html, "<input[^>]*value=""Credit Note""[^>]*>").Value)
     End Sub
 
+    <Fact> Sub Parameter_LoadShowsGroup()
+        Dim group = NewLookup("One")
+        Dim lookup = NewLookup("Alpha")
+        Db.Scalar("update com_lookup_mst_t set lookup_group_id = @g where lookup_id = @l", "g", group, "l", lookup)
+        Dim b = OpenLookup("N", lookup)
+        b.Post("", "", P & "btn_load", "Load")
+        Dim groups = Regex.Match(b.Html, "<select[^>]*ddl_groupe"".*?</select>", RegexOptions.Singleline).Value
+        Assert.Contains(">" & CStr(Db.Scalar("select lookup_name::text from com_lookup_mst_t where lookup_id = @g", "g", group)) & "</option>", groups)
+    End Sub
+
     <Fact> Sub Parameter_EditAddRemoveSave()
         Dim lookup = NewLookup("Alpha", "Beta")
         Dim b = OpenLookup("N", lookup)
@@ -316,6 +328,9 @@ Public Class MasterTests
         b.Post("", "", RowOf(b.Html, "grid_parameter", "Beta") & "txt_grid_code", "ALP", P & "btn_submit", "Save")
         Assert.DoesNotContain("Data Saved Successfully", b.Html)
         Assert.Equal("BET", CStr(Db.Scalar("select lookup_name_code::text from com_lookup_values_mst_t where lookup_id = @l and lookup_value_name = 'Beta'", "l", lookup)))
+        b = OpenLookup("N", lookup)
+        b.Post("", "", RowOf(b.Html, "grid_parameter", "Alpha") & "txt_grid_code", "BET", P & "btn_submit", "Save")
+        Assert.DoesNotContain("Data Saved Successfully", b.Html)
     End Sub
 
     <Fact> Sub ParameterIndex_ReorderValuesAndReturn()
