@@ -359,8 +359,8 @@ CREATE OR REPLACE FUNCTION com_stu_course_paid_up_sp(m_student_course_id integer
   m_machine_name citext DEFAULT NULL, m_active citext DEFAULT NULL, OUT message integer) LANGUAGE plpgsql AS $$
 BEGIN
   UPDATE COM_STU_COURSE_MST_T SET Paid_Amt = coalesce(m_paid_amt, 0),
-    Course_Complete = nullif(replace(m_course_complete::text, chr(0), ''), ''),
-    Active = coalesce(nullif(replace(m_active::text, chr(0), ''), ''), Active), Record_Modified_Count = m_record_modified_count,
+    Course_Complete = nullif(m_course_complete::text, ''),
+    Active = coalesce(nullif(m_active::text, ''), Active), Record_Modified_Count = m_record_modified_count,
     Modified_By = m_modified_by, Modified_On = now(), Machine_Name = m_machine_name
   WHERE Student_Course_Id = m_student_course_id;
   message := CASE WHEN FOUND THEN 1 ELSE -1 END;

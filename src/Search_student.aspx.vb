@@ -212,10 +212,10 @@ Public Class Search_student
 
     Protected Sub student_grid_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles student_grid.PageIndexChanging
         student_grid.PageIndex = e.NewPageIndex
-        Dim selected_items As New Collections.Hashtable
-        Dim i As Integer = 0
+        Dim selected_items As Collections.Hashtable = If(TypeOf ViewState("selected_item") Is Collections.Hashtable, ViewState("selected_item"), New Collections.Hashtable)
+        Dim i As Integer = selected_items.Count
         For Each dgdRow As GridViewRow In student_grid.Rows
-            If CType(dgdRow.FindControl("chk_row"), CheckBox).Checked = True Then
+            If CType(dgdRow.FindControl("chk_row"), CheckBox).Checked = True And Not selected_items.ContainsValue((student_grid.DataKeys(dgdRow.RowIndex).Value.ToString()) + "~" + CType(dgdRow.FindControl("std_name"), HiddenField).Value.ToString()) Then
                 i = i + 1
                 selected_items.Add(i, (student_grid.DataKeys(dgdRow.RowIndex).Value.ToString()) + "~" + CType(dgdRow.FindControl("std_name"), HiddenField).Value.ToString())
             End If

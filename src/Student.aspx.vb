@@ -1429,6 +1429,7 @@ Public Class Student
             Dim str As String = ConfigurationManager.AppSettings("stu_image").ToString
             Dim fileName As String = AsyncFileUpload1.FileName
             Dim ind As Integer = fileName.LastIndexOf(".")
+            If ind < 0 OrElse Array.IndexOf(New String() {".jpg", ".jpeg", ".png", ".gif", ".bmp"}, fileName.Substring(ind).ToLower()) < 0 Then Exit Sub
 
             Dim ext As String = fileName.Substring(ind, fileName.Length - ind)
             If File.Exists(Server.MapPath(str & "STU_" & Session("MACHINE_NAME").ToString() & ext)) = True Then
@@ -1532,6 +1533,7 @@ Public Class Student
 
     End Sub
     Private Sub AsyncUpload1_FileUploaded(sender As Object, e As FileUploadedEventArgs) Handles AsyncUpload1.FileUploaded
+        If Array.IndexOf(New String() {".jpg", ".jpeg", ".png", ".gif", ".bmp"}, e.File.GetExtension().ToLower()) < 0 Then Exit Sub
         Dim stream As Stream = e.File.InputStream
         Session("uploafile") = e.File
 

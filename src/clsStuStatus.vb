@@ -96,7 +96,7 @@ Public Class clsStuStatus
         Try
             With m_std_command.Parameters
                 .Add(New SqlClient.SqlParameter("@M_Student_Course_Id", SqlDbType.Int)).Value = stdCourse.stu_courseId
-                .Add(New SqlClient.SqlParameter("@M_PAID_AMT", SqlDbType.Int)).Value = stdCourse.paid_amt
+                .Add(New SqlClient.SqlParameter("@M_PAID_AMT", SqlDbType.Decimal)).Value = stdCourse.paid_amt
                 .Add(New SqlClient.SqlParameter("@M_Course_Complete", SqlDbType.VarChar)).Value = stdCourse.Course_Complete
                 .Add(New SqlClient.SqlParameter("@M_Record_Modified_Count", SqlDbType.Int)).Value = stdCourse.Record_Modified_Count
                 .Add(New SqlClient.SqlParameter("@M_Modified_by", SqlDbType.VarChar)).Value = stdCourse.Modified_by

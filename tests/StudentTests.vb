@@ -102,6 +102,8 @@ Public Class StudentTests
         Dim id = NewStudent(last)
         Dim b = Open("Student.aspx?STUDENT_MST_ID=" & id)
         Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg==")
+        b.PostFile(P & "AsyncUpload1", "me.aspx", png)
+        Assert.DoesNotContain("data:image/", b.Html)
         b.PostFile(P & "AsyncUpload1", "me.png", png)
         Assert.Contains("data:image/png;base64,", b.Html)
         b.Post("", "", P & "btnSubmit", "Save")
@@ -247,6 +249,11 @@ Public Class StudentTests
         b.Post(P & "student_grid", "Page$2")
         Assert.True(b.Html.IndexOf(">Test Pg02" & id & "<") < b.Html.IndexOf(">Test Pg01" & id & "<"))
         Assert.DoesNotContain("Pg12" & id, b.Html)
+        Dim row = Regex.Match(b.Html, "name=""([^""]*\$)std_name"" value=""Test Pg02" & id & """").Groups(1).Value
+        b.Post(P & "student_grid", "Page$1", row & "chk_row", "on")
+        b.Post(P & "student_grid", "Page$2")
+        b.Post("", "", P & "btndelete", "Delete")
+        Assert.Equal(0L, Db.Scalar("select count(*) from com_student_mst_t where last_name = @n", "n", "Pg02" & id))
     End Sub
 
     <Fact> Sub SearchStudent_DeleteTicked()
@@ -281,6 +288,10 @@ Public Class StudentTests
         b.Post("", "", P & "ddlCourse", "1", P & "txtFrmDate", "01/01/2025", P & "txtToDate", "31/01/2025", P & "txtName", id, P & "btnLoad", "Search")
         Assert.Contains(">Test StA" & id & "<", b.Html)
         Assert.DoesNotContain("StB" & id, b.Html)
+        Dim paid = Regex.Match(b.Html, "name=""([^""]*\$)txtPaidAmt""").Groups(1).Value
+        b.Post("", "", paid & "txtPaidAmt", "12.50", P & "btn_Save", "Save")
+        Assert.Contains("Data Saved Successfully", b.Html)
+        Assert.Equal(12.5D, CDec(Db.Scalar("select paid_amt from com_stu_course_mst_t where student_mst_id = @i", "i", a)))
         b.Post("", "", P & "txtFrmDate", "11/01/2025", P & "btnLoad", "Search")
         Assert.DoesNotContain("StA" & id, b.Html)
     End Sub

@@ -351,8 +351,8 @@ Public Class TdsReader
 
     Shared Function Decode(type As Byte, data As Byte()) As Object
         Select Case type
-            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(data)
-            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(data)
+            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(data).Replace(ChrW(0), "")
+            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(1252).GetString(data).Replace(ChrW(0), "")
             Case Else : Return data
         End Select
     End Function
