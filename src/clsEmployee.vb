@@ -735,9 +735,9 @@ Public Class clsEmployee
         m_emp_command.CommandType = CommandType.StoredProcedure
         m_emp_command.Transaction = SQLHelper.Transaction
         m_emp_command.Connection = SQLHelper.igisqlconnection
-        m_emp_command.CommandText = "COM_EMPLOYEE_EMAIL_MST_DEL_SP"
+        m_emp_command.CommandText = "COM_EMPLOYEE_LEVEL_MST_DEL_SP"
         With m_emp_command.Parameters
-            .Add(New SqlClient.SqlParameter("@M_Employee_Email_Id", SqlDbType.Int)).Value = emp_level_id
+            .Add(New SqlClient.SqlParameter("@M_Emp_Level_Mst_Id", SqlDbType.Int)).Value = emp_level_id
             .Add(New SqlClient.SqlParameter("@MESSAGE", SqlDbType.Int))
         End With
         With m_emp_command

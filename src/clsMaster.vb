@@ -306,7 +306,7 @@ Public Function ManageLocation(ByVal delemailid As String, ByVal Loc As strLocat
         Dim Unit As String
         Dim Sub_Unit As String
         Dim Symbol As String
-        Dim SPECIAL_COMMENTS As Char
+        Dim SPECIAL_COMMENTS As String
         Dim Address1 As String
         Dim Address2 As String
         Dim Address3 As String

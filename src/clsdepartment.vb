@@ -153,6 +153,8 @@ Public Class clsdepartment
     Public Function Insert_update_email(ByVal dept_email_class As Collection, ByVal dept_id As Integer) As Integer
         Dim dept_email_class1 As department_email_class
         Try
+            ' An empty collection counts as success (1), as in Insert_update_screen.
+            Insert_update_email = 1
             For Each dept_email_class1 In dept_email_class
                 m_dept_command = New SqlCommand
                 m_dept_command.Transaction = SQLHelper.Transaction
