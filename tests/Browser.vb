@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
 
-' The site keeps one connection and one pending transaction for the whole process, so tests run one at a time.
+' The tests share one site and one database, and some read rows that others add, so they run one at a time.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Drives the running site over HTTP as a browser does: cookies, redirects, and WebForms postbacks.
