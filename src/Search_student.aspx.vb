@@ -215,9 +215,10 @@ Public Class Search_student
         Dim selected_items As Collections.Hashtable = If(TypeOf ViewState("selected_item") Is Collections.Hashtable, ViewState("selected_item"), New Collections.Hashtable)
         Dim i As Integer = selected_items.Count
         For Each dgdRow As GridViewRow In student_grid.Rows
-            If CType(dgdRow.FindControl("chk_row"), CheckBox).Checked = True And Not selected_items.ContainsValue((student_grid.DataKeys(dgdRow.RowIndex).Value.ToString()) + "~" + CType(dgdRow.FindControl("std_name"), HiddenField).Value.ToString()) Then
+            Dim item As String = (student_grid.DataKeys(dgdRow.RowIndex).Value.ToString()) + "~" + CType(dgdRow.FindControl("std_name"), HiddenField).Value.ToString()
+            If CType(dgdRow.FindControl("chk_row"), CheckBox).Checked = True And Not selected_items.ContainsValue(item) Then
                 i = i + 1
-                selected_items.Add(i, (student_grid.DataKeys(dgdRow.RowIndex).Value.ToString()) + "~" + CType(dgdRow.FindControl("std_name"), HiddenField).Value.ToString())
+                selected_items.Add(i, item)
             End If
         Next
         ViewState("selected_item") = selected_items

@@ -15,6 +15,8 @@ Public Class Student
     Dim courseRecCnt As Integer
     Dim count As Integer = 0
     Dim strCourseEnrolled = ""
+    ' The only file types taken as a student photo.
+    Private Shared ReadOnly ImageExtensions() As String = {".jpg", ".jpeg", ".png", ".gif", ".bmp"}
     Dim FlagEnrolled As Int16 = 0
     Dim FlagCourseComplete As Int16 = 0
     Dim clsSchool As Cls_SYTANIX_School
@@ -1429,7 +1431,7 @@ Public Class Student
             Dim str As String = ConfigurationManager.AppSettings("stu_image").ToString
             Dim fileName As String = AsyncFileUpload1.FileName
             Dim ind As Integer = fileName.LastIndexOf(".")
-            If ind < 0 OrElse Array.IndexOf(New String() {".jpg", ".jpeg", ".png", ".gif", ".bmp"}, fileName.Substring(ind).ToLower()) < 0 Then Exit Sub
+            If ind < 0 OrElse Array.IndexOf(ImageExtensions, fileName.Substring(ind).ToLower()) < 0 Then Exit Sub
 
             Dim ext As String = fileName.Substring(ind, fileName.Length - ind)
             If File.Exists(Server.MapPath(str & "STU_" & Session("MACHINE_NAME").ToString() & ext)) = True Then
@@ -1533,7 +1535,7 @@ Public Class Student
 
     End Sub
     Private Sub AsyncUpload1_FileUploaded(sender As Object, e As FileUploadedEventArgs) Handles AsyncUpload1.FileUploaded
-        If Array.IndexOf(New String() {".jpg", ".jpeg", ".png", ".gif", ".bmp"}, e.File.GetExtension().ToLower()) < 0 Then Exit Sub
+        If Array.IndexOf(ImageExtensions, e.File.GetExtension().ToLower()) < 0 Then Exit Sub
         Dim stream As Stream = e.File.InputStream
         Session("uploafile") = e.File
 
