@@ -912,6 +912,7 @@ Public Class Invoice
             txtBody.Text = "Dear Customer," & vbCrLf & vbCrLf & "Plese find attached Invoice." & vbCrLf & vbCrLf
             txtfooter.Text = "Regards," & vbCrLf & "Accounting Department"
         End While
+        dtrEmail.Close()
 
         ScriptManager.RegisterStartupScript(Page, Page.GetType, "Div", "document.getElementById('divEMail').style.display = '';", True)
     End Sub
@@ -961,15 +962,16 @@ Public Class Invoice
             Dim outputProvider As DataDynamics.Reports.Rendering.IO.FileStreamProvider = New DataDynamics.Reports.Rendering.IO.FileStreamProvider(destinationInfo.Directory, Path.GetFileNameWithoutExtension(destinationInfo.Name))
             r.Render(extension, outputProvider, p)
             sendMail()
-            Dim files As String() = Directory.GetFiles(exportpath, "*" & CInt(Request("INVOICE_MST_ID")).ToString & "*.*")
+            Dim files As String() = Directory.GetFiles(exportpath, "Invoice#" & CInt(Request("INVOICE_MST_ID")).ToString & ".*")
             For Each strFile As String In files
                 File.Delete(strFile)
             Next
         Catch ex As Exception
-            Dim files As String() = Directory.GetFiles(exportpath, "*" & CInt(Request("INVOICE_MST_ID")).ToString & "*.*")
+            Dim files As String() = Directory.GetFiles(exportpath, "Invoice#" & CInt(Request("INVOICE_MST_ID")).ToString & ".*")
             For Each strFile As String In files
                 File.Delete(strFile)
             Next
+            ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "Msg", "ShowMsgBox('EMail Sending Failed');", True)
         End Try
     End Sub
     Private Function PrintReport(ByVal invoice_id As Integer, ByVal reportName As String) As DataDynamics.Reports.ReportRuntime

@@ -711,6 +711,7 @@ Public Class Student
             Me.ViewState("rec_modify") = reader("Record_Modified_Count")
 
         End If
+        reader.Close()
 
     End Function
 
@@ -949,7 +950,8 @@ Public Class Student
                     stud_course.Student_Course_Id = CInt(grvStudentCourse.DataKeys(i).Value)
                     stud_course.Course_Mst_Id = CInt(drpCourse.SelectedValue)
                     Dim dcc As DropDownList = CType(grvStudentCourse.Rows(i).FindControl("ddlCurr"), DropDownList)
-                    stud_course.Amt = CDbl(CType(grvStudentCourse.Rows(i).FindControl("txtAmt"), TextBox).Text)
+                    Dim strAmt As String = CType(grvStudentCourse.Rows(i).FindControl("txtAmt"), TextBox).Text
+                    stud_course.Amt = If(IsNumeric(strAmt), CDbl(strAmt), 0)
                     stud_course.Paid_Amt = CDbl(CType(grvStudentCourse.Rows(i).FindControl("txtPaidAmt"), TextBox).Text)
                     If dcc.SelectedIndex > 0 Then
                         stud_course.Curr_ID = CInt(dcc.SelectedValue)
@@ -1183,12 +1185,12 @@ Public Class Student
                 End If
                 addednewrow("Student_Course_Id") = grvStudentCourse.DataKeys(rowGrid.RowIndex).Value
                 addednewrow("Record_Modified_Count") = CType(rowGrid.FindControl("hid_rec_count"), HiddenField).Value
-                If Not CType(rowGrid.FindControl("cboCourse"), DropDownList).SelectedIndex = 0 Then
+                If CType(rowGrid.FindControl("cboCourse"), DropDownList).SelectedIndex > 0 Then
                     addednewrow("Course_Mst_Id") = CInt(CType(rowGrid.FindControl("cboCourse"), DropDownList).Text)
                 Else
                     addednewrow("Course_Mst_Id") = 0
                 End If
-                If CType(rowGrid.FindControl("cboCourseDate"), DropDownList).SelectedIndex = 0 Then
+                If CType(rowGrid.FindControl("cboCourseDate"), DropDownList).SelectedIndex <= 0 Then
                     addednewrow("Course_Schedule_Id") = 0
                 Else
                     addednewrow("Course_Schedule_Id") = CInt(CType(rowGrid.FindControl("cboCourseDate"), DropDownList).Text)
@@ -1339,7 +1341,7 @@ Public Class Student
                     End If
                     addednewrow("Student_Course_Id") = grvStudentCourse.DataKeys(rowGrid.RowIndex).Value
                     addednewrow("Record_Modified_Count") = CType(rowGrid.FindControl("hid_rec_count"), HiddenField).Value
-                    If Not CType(rowGrid.FindControl("cboCourse"), DropDownList).SelectedIndex = 0 Then
+                    If CType(rowGrid.FindControl("cboCourse"), DropDownList).SelectedIndex > 0 Then
                         addednewrow("Course_Mst_Id") = CInt(CType(rowGrid.FindControl("cboCourse"), DropDownList).Text)
                     Else
                         addednewrow("Course_Mst_Id") = 0

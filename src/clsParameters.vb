@@ -472,9 +472,7 @@ Public Class clsParameters
                 With cmd
                     .Connection = SQLHelper.igisqlconnection
                     .CommandType = CommandType.StoredProcedure
-                    ' The global branch calls COM_LOOKUP_MST_GLOBAL_GET_ALL with @Lookup_Id. The
-                    ' location branch calls COM_LOOKUP_VALUES_MST_GET_COL_SP.
-                    .CommandText = "COM_LOOKUP_MST_GLOBAL_GET_ALL"
+                    .CommandText = "COM_LOOKUP_VALUES_MST_GET_COL_SP"
 
                 End With
                 Dim pr1 As SqlParameter = New SqlParameter("@Lookup_Id", id)

@@ -300,10 +300,13 @@ Public Class MasterTests
         Dim group = NewLookup("One")
         Dim lookup = NewLookup("Alpha")
         Db.Scalar("update com_lookup_mst_t set lookup_group_id = @g where lookup_id = @l", "g", group, "l", lookup)
-        Dim b = OpenLookup("N", lookup)
-        b.Post("", "", P & "btn_load", "Load")
-        Dim groups = Regex.Match(b.Html, "<select[^>]*ddl_groupe"".*?</select>", RegexOptions.Singleline).Value
-        Assert.Contains(">" & CStr(Db.Scalar("select lookup_name::text from com_lookup_mst_t where lookup_id = @g", "g", group)) & "</option>", groups)
+        For Each srvr In {"N", "Y"}
+            Db.Scalar("update com_lookup_mst_t set lookup_global_status = @s where lookup_id = @l", "s", srvr, "l", lookup)
+            Dim b = OpenLookup(srvr, lookup)
+            b.Post("", "", P & "btn_load", "Load")
+            Dim groups = Regex.Match(b.Html, "<select[^>]*ddl_groupe"".*?</select>", RegexOptions.Singleline).Value
+            Assert.Contains(">" & CStr(Db.Scalar("select lookup_name::text from com_lookup_mst_t where lookup_id = @g", "g", group)) & "</option>", groups)
+        Next
     End Sub
 
     <Fact> Sub Parameter_EditAddRemoveSave()
