@@ -202,11 +202,11 @@ CREATE OR REPLACE FUNCTION com_lookup_valuefield(l COM_LOOKUP_MST_T) RETURNS tex
   SELECT concat_ws('~', l.Lookup_Id, coalesce(l.Lookup_Editable_Status, 'Y'), coalesce(l.Lookup_Code_Locked, 'N'), coalesce(l.Lookup_UK_Locked, 'N'),
                    coalesce(l.Lookup_Short_Locked, 'N'), coalesce(l.Lookup_Global_Status, 'N')) $$;
 
--- without lookup_id: the global lookups; with it: the lookups of that group
-CREATE OR REPLACE FUNCTION com_lookup_mst_global_get_all(lookup_id integer DEFAULT NULL)
-RETURNS TABLE (lookup_name citext, valuefield text, lookup_id integer) LANGUAGE sql AS $$
-  SELECT l.Lookup_Name, com_lookup_valuefield(l), l.Lookup_Id FROM COM_LOOKUP_MST_T l
-  WHERE l.Status = 'Y' AND CASE WHEN $1 IS NULL THEN l.Lookup_Global_Status = 'Y' ELSE l.Lookup_Group_Id = $1 END ORDER BY l.Lookup_Name $$;
+-- the global lookups
+CREATE OR REPLACE FUNCTION com_lookup_mst_global_get_all()
+RETURNS TABLE (lookup_name citext, valuefield text) LANGUAGE sql AS $$
+  SELECT l.Lookup_Name, com_lookup_valuefield(l) FROM COM_LOOKUP_MST_T l
+  WHERE l.Status = 'Y' AND l.Lookup_Global_Status = 'Y' ORDER BY l.Lookup_Name $$;
 
 CREATE OR REPLACE FUNCTION com_lookup_mst_get_all_sp(loc_id integer DEFAULT 0)
 RETURNS TABLE (lookup_name citext, valuefield text, lookup_global_status citext, lookup_editable_status citext) LANGUAGE sql AS $$
